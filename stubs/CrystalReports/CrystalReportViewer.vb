@@ -20,8 +20,8 @@ Namespace Global.CrystalDecisions.Windows.Forms
 
         Private Sub ShowReport(ByVal report As CrystalReports.Engine.ReportDocument)
             Controls.Clear()
-            Dim rows As New System.Windows.Forms.DataGridView With {.Dock = System.Windows.Forms.DockStyle.Fill, .ReadOnly = True, .Name = "DataResult"}
-            Dim parameters As New System.Windows.Forms.DataGridView With {.Dock = System.Windows.Forms.DockStyle.Left, .Width = 360, .ReadOnly = True, .Name = "Parameters"}
+            Dim rows As New System.Windows.Forms.DataGridView With {.Dock = System.Windows.Forms.DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False, .Name = "DataResult"}
+            Dim parameters As New System.Windows.Forms.DataGridView With {.Dock = System.Windows.Forms.DockStyle.Left, .Width = 360, .ReadOnly = True, .AllowUserToAddRows = False, .Name = "Parameters"}
             Dim chart As New System.Windows.Forms.PictureBox With {.Dock = System.Windows.Forms.DockStyle.Top, .SizeMode = System.Windows.Forms.PictureBoxSizeMode.CenterImage, .Name = "Images"}
             Dim values As New DataTable
             values.Columns.Add("Name")
