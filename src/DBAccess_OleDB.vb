@@ -9,7 +9,7 @@ Public Class DBAccess_OleDB
     ''' DBPath is relative to the program's folder.
     ''' </summary>
     Public Sub New(ByVal DBPath As String)
-        conn = New OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, DBPath))
+        conn = New OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & System.IO.Path.Combine(System.IO.Path.GetDirectoryName(GetType(DBAccess_OleDB).Assembly.Location), DBPath))
     End Sub
 
     Public Function GetDataTable(ByVal sql As String) As DataTable
