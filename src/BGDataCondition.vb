@@ -7,14 +7,14 @@ Public Class BGDataCondition
         DataList
     End Enum
 
-    Dim Lang As String = PublicFunction.getGroupContext("en", "Language", My.Settings.SLang)
+    Protected Lang As String = PublicFunction.getGroupContext("en", "Language", My.Settings.SLang)
 
     Public Property ConditionType As DataConditionType
 
     ''' <summary>
     ''' Fills the period and slot lists and the captions.
     ''' </summary>
-    Public Sub addComboBoxData()
+    Public Overridable Sub addComboBoxData()
         Dim getDa As New GetData
         ComboBox1.DataSource = getDa.getLanguageItem("DateRange", Lang)
         ComboBox1.DisplayMember = "LI_Context"
@@ -25,30 +25,30 @@ Public Class BGDataCondition
         RadioButton1.Text = MainForm.rm.GetString("Condition_Period")
         RadioButton2.Text = MainForm.rm.GetString("Condition_Date")
         Label1.Text = MainForm.rm.GetString("Condition_Slot")
-        setPeriod(ComboBox1, DTP_BGFrom, DTP_BGTo)
+        setPeriod()
     End Sub
 
     ''' <summary>
     ''' A period of 1 to 4 (the last 7, 30, 60 or 90 days) sets the dates to today less that period,
     ''' and today. All (5) leaves them.
     ''' </summary>
-    Friend Shared Sub setPeriod(ByVal period As ComboBox, ByVal dateFrom As DateTimePicker, ByVal dateTo As DateTimePicker)
+    Private Sub setPeriod()
         Dim days As Integer() = {0, 7, 30, 60, 90}
-        Dim code As Integer = Convert.ToInt32(period.SelectedValue)
+        Dim code As Integer = Convert.ToInt32(ComboBox1.SelectedValue)
         If code >= 1 AndAlso code <= 4 Then
-            dateTo.Value = Date.Today
-            dateFrom.Value = Date.Today.AddDays(-days(code))
+            DTP_BGTo.Value = Date.Today
+            DTP_BGFrom.Value = Date.Today.AddDays(-days(code))
         End If
     End Sub
 
     Private Sub ComboBox1_SelectedValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBox1.SelectedValueChanged
-        setPeriod(ComboBox1, DTP_BGFrom, DTP_BGTo)
+        setPeriod()
     End Sub
 
     Private Sub RadioButton1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButton1.CheckedChanged
         ComboBox1.Enabled = RadioButton1.Checked
         DTP_BGFrom.Enabled = Not RadioButton1.Checked
         DTP_BGTo.Enabled = Not RadioButton1.Checked
-        If RadioButton1.Checked Then setPeriod(ComboBox1, DTP_BGFrom, DTP_BGTo)
+        If RadioButton1.Checked Then setPeriod()
     End Sub
 End Class

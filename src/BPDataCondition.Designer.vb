@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class BPDataCondition
-    Inherits System.Windows.Forms.UserControl
+    Inherits Teldalor.BGDataCondition
 
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
@@ -14,12 +14,6 @@ Partial Class BPDataCondition
 
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.RadioButton1 = New System.Windows.Forms.RadioButton
-        Me.ComboBox1 = New System.Windows.Forms.ComboBox
-        Me.RadioButton2 = New System.Windows.Forms.RadioButton
-        Me.DTP_BGFrom = New System.Windows.Forms.DateTimePicker
-        Me.Label3 = New System.Windows.Forms.Label
-        Me.DTP_BGTo = New System.Windows.Forms.DateTimePicker
         Me.GroupBox1 = New System.Windows.Forms.GroupBox
         Me.RadioButton3 = New System.Windows.Forms.RadioButton
         Me.ComboBox2 = New System.Windows.Forms.ComboBox
@@ -29,58 +23,6 @@ Partial Class BPDataCondition
         Me.DateTimePicker2 = New System.Windows.Forms.DateTimePicker
         Me.GroupBox1.SuspendLayout()
         Me.SuspendLayout()
-        '
-        'RadioButton1
-        '
-        Me.RadioButton1.Checked = True
-        Me.RadioButton1.ForeColor = System.Drawing.Color.Navy
-        Me.RadioButton1.Location = New System.Drawing.Point(10, 8)
-        Me.RadioButton1.Name = "RadioButton1"
-        Me.RadioButton1.Size = New System.Drawing.Size(110, 24)
-        Me.RadioButton1.TabIndex = 0
-        Me.RadioButton1.TabStop = True
-        '
-        'ComboBox1
-        '
-        Me.ComboBox1.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.ComboBox1.Location = New System.Drawing.Point(125, 8)
-        Me.ComboBox1.Name = "ComboBox1"
-        Me.ComboBox1.Size = New System.Drawing.Size(200, 23)
-        Me.ComboBox1.TabIndex = 1
-        '
-        'RadioButton2
-        '
-        Me.RadioButton2.ForeColor = System.Drawing.Color.Navy
-        Me.RadioButton2.Location = New System.Drawing.Point(10, 40)
-        Me.RadioButton2.Name = "RadioButton2"
-        Me.RadioButton2.Size = New System.Drawing.Size(110, 24)
-        Me.RadioButton2.TabIndex = 2
-        '
-        'DTP_BGFrom
-        '
-        Me.DTP_BGFrom.Enabled = False
-        Me.DTP_BGFrom.Format = System.Windows.Forms.DateTimePickerFormat.Short
-        Me.DTP_BGFrom.Location = New System.Drawing.Point(125, 40)
-        Me.DTP_BGFrom.Name = "DTP_BGFrom"
-        Me.DTP_BGFrom.Size = New System.Drawing.Size(130, 23)
-        Me.DTP_BGFrom.TabIndex = 3
-        '
-        'Label3
-        '
-        Me.Label3.Location = New System.Drawing.Point(262, 43)
-        Me.Label3.Name = "Label3"
-        Me.Label3.Size = New System.Drawing.Size(16, 18)
-        Me.Label3.TabIndex = 4
-        Me.Label3.Text = "~"
-        '
-        'DTP_BGTo
-        '
-        Me.DTP_BGTo.Enabled = False
-        Me.DTP_BGTo.Format = System.Windows.Forms.DateTimePickerFormat.Short
-        Me.DTP_BGTo.Location = New System.Drawing.Point(285, 40)
-        Me.DTP_BGTo.Name = "DTP_BGTo"
-        Me.DTP_BGTo.Size = New System.Drawing.Size(130, 23)
-        Me.DTP_BGTo.TabIndex = 5
         '
         'RadioButton3
         '
@@ -155,24 +97,14 @@ Partial Class BPDataCondition
         'BPDataCondition
         '
         Me.Controls.Add(Me.GroupBox1)
-        Me.Controls.Add(Me.DTP_BGTo)
-        Me.Controls.Add(Me.Label3)
-        Me.Controls.Add(Me.DTP_BGFrom)
-        Me.Controls.Add(Me.RadioButton2)
-        Me.Controls.Add(Me.ComboBox1)
-        Me.Controls.Add(Me.RadioButton1)
+        Me.Label1.Visible = False
+        Me.SlotComboBox1.Visible = False
         Me.Name = "BPDataCondition"
         Me.Size = New System.Drawing.Size(690, 169)
         Me.GroupBox1.ResumeLayout(False)
         Me.ResumeLayout(False)
 
     End Sub
-    Friend WithEvents RadioButton1 As System.Windows.Forms.RadioButton
-    Friend WithEvents ComboBox1 As System.Windows.Forms.ComboBox
-    Friend WithEvents RadioButton2 As System.Windows.Forms.RadioButton
-    Friend WithEvents DTP_BGFrom As System.Windows.Forms.DateTimePicker
-    Friend WithEvents Label3 As System.Windows.Forms.Label
-    Friend WithEvents DTP_BGTo As System.Windows.Forms.DateTimePicker
     Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
     Friend WithEvents RadioButton3 As System.Windows.Forms.RadioButton
     Friend WithEvents ComboBox2 As System.Windows.Forms.ComboBox
