@@ -123,6 +123,10 @@ Public MustInherit Class DatabaseTest
         Return shown
     End Function
 
+    Protected Shared Function Param(ByVal report As CrystalDecisions.CrystalReports.Engine.ReportDocument, ByVal name As String) As Object
+        Return report.ParameterValues.Find(Function(p) p.Key = name).Value
+    End Function
+
     Protected Shared Function Rows(ByVal report As CrystalDecisions.CrystalReports.Engine.ReportDocument) As DataTable
         Return report.DataSource.Tables("DataResult")
     End Function

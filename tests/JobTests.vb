@@ -32,11 +32,11 @@ Public Class JobTests
         f.Close()
         Assert.IsType(Of Report.BGReport)(report)
         Assert.Equal({"150", "65", "190", "95"}, Rows(report).Rows.Cast(Of DataRow)().Select(Function(r) r("MR_Value1").ToString).ToArray())
-        Assert.Equal(4, report.GetParameterValue("N1"))
-        Assert.Equal({"125.00", "190.00", "65.00", "55.83"}, {report.GetParameterValue("AVG1"), report.GetParameterValue("Max1"), report.GetParameterValue("Min1"), report.GetParameterValue("SD1")})
-        Assert.Equal({1, 2, 1}, {report.GetParameterValue("N2"), report.GetParameterValue("N3"), report.GetParameterValue("N4")})
-        Assert.Equal({"100.00%", "25.00%", "50.00%", "25.00%"}, {report.GetParameterValue("P1"), report.GetParameterValue("P2"), report.GetParameterValue("P3"), report.GetParameterValue("P4")})
-        Assert.Equal("Alice", report.GetParameterValue("UserName"))
+        Assert.Equal(4, Param(report, "N1"))
+        Assert.Equal({"125.00", "190.00", "65.00", "55.83"}, {Param(report, "AVG1"), Param(report, "Max1"), Param(report, "Min1"), Param(report, "SD1")})
+        Assert.Equal({1, 2, 1}, {Param(report, "N2"), Param(report, "N3"), Param(report, "N4")})
+        Assert.Equal({"100.00%", "25.00%", "50.00%", "25.00%"}, {Param(report, "P1"), Param(report, "P2"), Param(report, "P3"), Param(report, "P4")})
+        Assert.Equal("Alice", Param(report, "UserName"))
         Assert.IsType(Of Byte())(report.DataSource.Tables("Images").Rows(0)(0))
     End Sub
 
@@ -48,10 +48,10 @@ Public Class JobTests
         f.Close()
         Assert.IsType(Of Report.BPReport)(report)
         Assert.Equal(3, Rows(report).Rows.Count)
-        Assert.Equal({3.0F, 118.33F, 150.0F, 85.0F, 32.53F}, {report.GetParameterValue("S_N1"), report.GetParameterValue("S_AVG1"), report.GetParameterValue("S_Max1"), report.GetParameterValue("S_Min1"), report.GetParameterValue("S_SD1")})
-        Assert.Equal({1.0F, 1.0F, 1.0F}, {report.GetParameterValue("S_N2"), report.GetParameterValue("S_N3"), report.GetParameterValue("S_N4")})
-        Assert.Equal({1.0F, 1.0F, 1.0F}, {report.GetParameterValue("D_N2"), report.GetParameterValue("D_N3"), report.GetParameterValue("D_N4")})
-        Assert.Equal({3.0F, 72.67F, 80.0F, 66.0F}, {report.GetParameterValue("H_N"), report.GetParameterValue("H_AVG"), report.GetParameterValue("H_Max"), report.GetParameterValue("H_Min")})
+        Assert.Equal({3.0F, 118.33F, 150.0F, 85.0F, 32.53F}, {Param(report, "S_N1"), Param(report, "S_AVG1"), Param(report, "S_Max1"), Param(report, "S_Min1"), Param(report, "S_SD1")})
+        Assert.Equal({1.0F, 1.0F, 1.0F}, {Param(report, "S_N2"), Param(report, "S_N3"), Param(report, "S_N4")})
+        Assert.Equal({1.0F, 1.0F, 1.0F}, {Param(report, "D_N2"), Param(report, "D_N3"), Param(report, "D_N4")})
+        Assert.Equal({3.0F, 72.67F, 80.0F, 66.0F}, {Param(report, "H_N"), Param(report, "H_AVG"), Param(report, "H_Max"), Param(report, "H_Min")})
         Assert.IsType(Of Byte())(report.DataSource.Tables("Images").Rows(0)(0))
     End Sub
 

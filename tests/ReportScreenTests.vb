@@ -43,7 +43,7 @@ Public Class ReportScreenTests
         Dim report = ClickOK(screen.PB_OK)
         f.Close()
         Assert.Equal({"65", "95"}, Rows(report).Rows.Cast(Of DataRow).Select(Function(r) r("MR_Value1").ToString).ToArray())
-        Assert.Equal(2, report.GetParameterValue("N1"))
+        Assert.Equal(2, Param(report, "N1"))
     End Sub
 
     <Fact>
@@ -59,7 +59,7 @@ Public Class ReportScreenTests
         Assert.Equal({6, 11}, {screen.BpDataCondition1.DateTimePicker1.Value.Hour, screen.BpDataCondition1.DateTimePicker2.Value.Hour})
         Dim morning = ClickOK(screen.PB_OK)
         Assert.Equal({"85", "150"}, Rows(morning).Rows.Cast(Of DataRow).Select(Function(r) r("MR_Value1").ToString).ToArray())
-        Assert.Equal(2.0F, morning.GetParameterValue("H_N"))
+        Assert.Equal(2.0F, Param(morning, "H_N"))
         screen.BpDataCondition1.RadioButton4.Checked = True
         screen.BpDataCondition1.DateTimePicker1.Value = Today.AddHours(12)
         screen.BpDataCondition1.DateTimePicker2.Value = Today.AddHours(23)
@@ -102,12 +102,12 @@ Public Class ReportScreenTests
         Dim bp = ClickOK(BPScreen(f).PB_OK)
         f.Close()
         Assert.Equal({"8.3", "3.6", "10.6", "5.3"}, Rows(bg).Rows.Cast(Of DataRow).Select(Function(r) r("MR_Value1").ToString).ToArray())
-        Assert.Equal({"10", "3.9", "mmol/L"}, {bg.GetParameterValue("UTraget"), bg.GetParameterValue("LTraget"), bg.GetParameterValue("BG_Unit")})
-        Assert.Equal({1, 2, 1}, {bg.GetParameterValue("N2"), bg.GetParameterValue("N3"), bg.GetParameterValue("N4")})
-        Assert.Equal("6.95", bg.GetParameterValue("AVG1"))
+        Assert.Equal({"10", "3.9", "mmol/L"}, {Param(bg, "UTraget"), Param(bg, "LTraget"), Param(bg, "BG_Unit")})
+        Assert.Equal({1, 2, 1}, {Param(bg, "N2"), Param(bg, "N3"), Param(bg, "N4")})
+        Assert.Equal("6.95", Param(bg, "AVG1"))
         Assert.Equal({"11.3", "16", "20"}, Rows(bp).Rows.Cast(Of DataRow).Select(Function(r) r("MR_Value1").ToString).ToArray())
-        Assert.Equal({"18.7", "kPa"}, {bp.GetParameterValue("Sys_LTraget"), bp.GetParameterValue("BP_Unit")})
-        Assert.Equal({1.0F, 1.0F, 1.0F}, {bp.GetParameterValue("S_N2"), bp.GetParameterValue("S_N3"), bp.GetParameterValue("S_N4")})
+        Assert.Equal({"18.7", "kPa"}, {Param(bp, "Sys_LTraget"), Param(bp, "BP_Unit")})
+        Assert.Equal({1.0F, 1.0F, 1.0F}, {Param(bp, "S_N2"), Param(bp, "S_N3"), Param(bp, "S_N4")})
     End Sub
 
     <Fact>
@@ -117,9 +117,9 @@ Public Class ReportScreenTests
         Dim f As MainForm = OpenMain(0)
         Dim report = ClickOK(BGScreen(f).PB_OK)
         f.Close()
-        Assert.Equal("5ft5in", report.GetParameterValue("Height"))
-        Assert.Equal(0, report.GetParameterValue("N1"))
-        Assert.Equal({"0%", "0%", "0%", "0%"}, {report.GetParameterValue("P1"), report.GetParameterValue("P2"), report.GetParameterValue("P3"), report.GetParameterValue("P4")})
-        Assert.Equal("0.00", report.GetParameterValue("AVG1"))
+        Assert.Equal("5ft5in", Param(report, "Height"))
+        Assert.Equal(0, Param(report, "N1"))
+        Assert.Equal({"0%", "0%", "0%", "0%"}, {Param(report, "P1"), Param(report, "P2"), Param(report, "P3"), Param(report, "P4")})
+        Assert.Equal("0.00", Param(report, "AVG1"))
     End Sub
 End Class

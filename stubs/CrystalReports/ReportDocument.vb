@@ -22,10 +22,6 @@ Namespace Global.CrystalDecisions.CrystalReports.Engine
                 ParameterValues.Add(New KeyValuePair(Of String, Object)(name, val))
             End If
         End Sub
-
-        Friend Function GetParameterValue(ByVal name As String) As Object
-            Return ParameterValues.Find(Function(p) p.Key = name).Value
-        End Function
     End Class
 
     Public Class ReportClass

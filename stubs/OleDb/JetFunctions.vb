@@ -3,14 +3,10 @@
 Namespace Global.System.Data.OleDb
 
     Friend NotInheritable Class JetFunctions
-        Private Shared registered As Boolean
-
         Friend Shared Sub Register()
-            If registered Then Return
             For Each t As Type In New Type() {GetType(JetHour), GetType(JetWeekDay), GetType(JetCSng), GetType(JetCStr), GetType(JetIIf), GetType(JetIsNull), GetType(JetStDev)}
                 SqliteFunction.RegisterFunction(t)
             Next
-            registered = True
         End Sub
 
         Friend Shared Function ToDate(ByVal value As Object) As Date
