@@ -44,8 +44,9 @@ Public Class MainForm
     ''' </summary>
     Private Sub LB_User_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LB_User.SelectedIndexChanged
         Dim user As String = New GetData().getUserID(LB_User.Text)
-        TP_BG.Controls.Clear()
-        TP_BP.Controls.Clear()
+        ' Disposing the previous user's screens also takes them off the tabs.
+        If TP_BG.Controls.Count > 0 Then TP_BG.Controls(0).Dispose()
+        If TP_BP.Controls.Count > 0 Then TP_BP.Controls(0).Dispose()
         TP_BG.Controls.Add(New BGPrintReport(user))
         TP_BP.Controls.Add(New BPPrintReport(user))
     End Sub
