@@ -702,11 +702,11 @@ Friend NotInheritable Class PublicFunction
     ''' <remarks></remarks>
     Public Shared Function chFormValue_Height_Feet(ByVal IValue As Single) As Single
         ' Stored height is in centimetres, and both branches floor to a whole number. In feet
-        ' mode, 175 cm is about 68.9 inches and shows as 5.
+        ' mode, the whole inches are taken once: 175 cm is about 68.9 inches, 68, and shows as 5.
         If My.Settings.SHeightUnit = 1 Then
             Return PublicFunction.my_NON_FLOAT_Round(IValue)
         ElseIf My.Settings.SHeightUnit = 2 Then
-            Return PublicFunction.my_NON_FLOAT_Round(CSng((IValue / 2.54)) / 12)
+            Return Fix(PublicFunction.my_NON_FLOAT_Round(CSng((IValue / 2.54))) / 12)
         End If
         Return 1
     End Function
@@ -716,7 +716,7 @@ Friend NotInheritable Class PublicFunction
             Return PublicFunction.my_NON_FLOAT_Round(IValue)
         ElseIf My.Settings.SHeightUnit = 2 Then
             ' Gives the inches left after whole feet: 175 cm gives 8.
-            Return PublicFunction.my_NON_FLOAT_Round(CSng((IValue / 2.54) Mod 12))
+            Return PublicFunction.my_NON_FLOAT_Round(CSng((IValue / 2.54))) Mod 12
         End If
         Return 1
     End Function
