@@ -116,6 +116,30 @@ Public Class DataRuleTests
         Assert.False(data.ifUserIDExist2(alice, "Carol"))
         Assert.False(data.CheckNewUserID("U3"))
         Assert.False(data.ifUserIDExist("U3"))
+        AddUser("U3", "bram")
+        Assert.True(data.ifUserNameExist("alice"))
+        Assert.Equal({"Alice", "Bob", "bram"}, data.getUserName().Rows.Cast(Of DataRow).Select(Function(r) r("UP_Name").ToString).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub SingleValuesComeBackAsStored()
+        Dim values As List(Of Object) = Profile("U1", "Alice")
+        values(values.IndexOf("UP_Weight") + 1) = 68.4F
+        values(values.IndexOf("UP_TargetU1") + 1) = 9.4F
+        Assert.Equal(1, New GetData().AddUser(Params(values.ToArray())))
+        Assert.Equal("68.4", PublicFunction.getUserData("U1", PublicFunction.UserDataType.Weight))
+        Assert.Equal(9.4, PublicFunction.getUserTarget_1("U1", PublicFunction.TargetType.UpperTarget_1))
+        AddBG(Today, Clock(7, 0), 1, 169)
+        AddBG(Today, Clock(8, 0), 2, 113.4F)
+        Assert.Equal(Of Object)(113.4F, data.getBGReportData(Today, Today, 0, "en", True).Rows(0)("MR_Value1"))
+        Assert.Equal("113.4", data.getBGDataString(Today, Today, 2, "en", True).Rows(0)("MR_Value1"))
+        For Each sys As Single In {128, 147, 92, 112.5F, 133}
+            AddBP(Today, Clock(9, 0), sys, 79.2F, 70)
+        Next
+        Dim n, avg, max, min, sd As String
+        data.getBPReportData(Today, Today, Today, Today, True, True, 0, 0, 1, n, avg, max, min, sd)
+        Assert.Equal({"5", "122.50", "147.00", "92.00", "21.04"}, {n, avg, max, min, sd})
+        Assert.Equal(Of Object)(79.2F, data.getBPData(Today, Today, Today, Today, True, True).Rows(0)("MR_Value2"))
     End Sub
 
     <Fact>

@@ -1,29 +1,29 @@
 -- The schema of TeldalorData\Result.teldalor and the rows the program reads. The database stand-in
 -- (stubs/OleDb) runs this file when the database does not exist yet. Dates and times are text
--- 'yyyy-MM-dd HH:mm:ss'.
+-- 'yyyy-MM-dd HH:mm:ss'. REAL stands for Jet's Single, and text compares without regard to case, as in Jet.
 CREATE TABLE UserProfile (
-  UP_AutoID INTEGER PRIMARY KEY AUTOINCREMENT, UP_UserID TEXT, UP_Name TEXT, UP_Birthdat DATETIME, UP_Sex INT,
-  UP_Height SINGLE, UP_Height1 SINGLE, UP_Height2 SINGLE, UP_Weight SINGLE,
-  UP_TargetU INT, UP_TargetU1 SINGLE, UP_TargetL INT, UP_TargetL1 SINGLE,
+  UP_AutoID INTEGER PRIMARY KEY AUTOINCREMENT, UP_UserID TEXT COLLATE NOCASE, UP_Name TEXT COLLATE NOCASE, UP_Birthdat DATETIME, UP_Sex INT,
+  UP_Height REAL, UP_Height1 REAL, UP_Height2 REAL, UP_Weight REAL,
+  UP_TargetU INT, UP_TargetU1 REAL, UP_TargetL INT, UP_TargetL1 REAL,
   UP_Time1 DATETIME, UP_Time2 DATETIME, UP_Time3 DATETIME, UP_Time4 DATETIME, UP_Time5 DATETIME, UP_Time6 DATETIME, UP_Time7 DATETIME,
   UP_Sys_TargetU INT, UP_Sys_TargetL INT, UP_Dia_TargetU INT, UP_Dia_TargetL INT,
-  UP_Sys_TargetU1 SINGLE, UP_Sys_TargetL1 SINGLE, UP_Dia_TargetU1 SINGLE, UP_Dia_TargetL1 SINGLE,
-  UP_ThermoTargetU SINGLE, UP_ThermoTargetL SINGLE, UP_ThermoTargetU1 SINGLE, UP_ThermoTargetL1 SINGLE);
+  UP_Sys_TargetU1 REAL, UP_Sys_TargetL1 REAL, UP_Dia_TargetU1 REAL, UP_Dia_TargetL1 REAL,
+  UP_ThermoTargetU REAL, UP_ThermoTargetL REAL, UP_ThermoTargetU1 REAL, UP_ThermoTargetL1 REAL);
 CREATE TABLE UserSystemSet (
-  US_AutoID INTEGER PRIMARY KEY AUTOINCREMENT, US_UserID TEXT, US_Lang INT, US_BGUnit INT, US_Meter INT, US_UserNo INT,
-  US_COM TEXT, US_BPUnit INT, US_HeightUnit INT, US_WeightUnit INT, US_ThermoUnit INT);
+  US_AutoID INTEGER PRIMARY KEY AUTOINCREMENT, US_UserID TEXT COLLATE NOCASE, US_Lang INT, US_BGUnit INT, US_Meter INT, US_UserNo INT,
+  US_COM TEXT COLLATE NOCASE, US_BPUnit INT, US_HeightUnit INT, US_WeightUnit INT, US_ThermoUnit INT);
 CREATE TABLE MResult (
-  MR_AutoID INTEGER PRIMARY KEY AUTOINCREMENT, MR_UserID TEXT, MR_Date DATETIME, MR_Time DATETIME, MR_Slot INT, MR_Type INT,
-  MR_Value1 SINGLE, MR_Value2 SINGLE, MR_Value3 INT, MR_BGType TEXT DEFAULT '00', MR_Note TEXT, MR_UploadDate TEXT,
-  MR_MProjCode TEXT);
+  MR_AutoID INTEGER PRIMARY KEY AUTOINCREMENT, MR_UserID TEXT COLLATE NOCASE, MR_Date DATETIME, MR_Time DATETIME, MR_Slot INT, MR_Type INT,
+  MR_Value1 REAL, MR_Value2 REAL, MR_Value3 INT, MR_BGType TEXT COLLATE NOCASE DEFAULT '00', MR_Note TEXT COLLATE NOCASE, MR_UploadDate TEXT COLLATE NOCASE,
+  MR_MProjCode TEXT COLLATE NOCASE);
 CREATE TABLE MeterInfo (
-  MI_AutoID INTEGER PRIMARY KEY AUTOINCREMENT, MeterName TEXT, MeterID TEXT, OrderNo INT, Visible TEXT, IsHID BOOLEAN, UserNo INT);
+  MI_AutoID INTEGER PRIMARY KEY AUTOINCREMENT, MeterName TEXT COLLATE NOCASE, MeterID TEXT COLLATE NOCASE, OrderNo INT, Visible TEXT COLLATE NOCASE, IsHID BOOLEAN, UserNo INT);
 CREATE TABLE LanguageItem (
-  LI_AutoID INTEGER PRIMARY KEY AUTOINCREMENT, LI_Type TEXT, LI_Language TEXT, LI_Cde INT, LI_Context TEXT);
+  LI_AutoID INTEGER PRIMARY KEY AUTOINCREMENT, LI_Type TEXT COLLATE NOCASE, LI_Language TEXT COLLATE NOCASE, LI_Cde INT, LI_Context TEXT COLLATE NOCASE);
 CREATE TABLE LanguageName (
-  LN_AutoID INTEGER PRIMARY KEY AUTOINCREMENT, LanguageName TEXT, LI_Cde INT, Visible TEXT, OrderNo INT);
+  LN_AutoID INTEGER PRIMARY KEY AUTOINCREMENT, LanguageName TEXT COLLATE NOCASE, LI_Cde INT, Visible TEXT COLLATE NOCASE, OrderNo INT);
 CREATE TABLE LiveUpdate (
-  UP_AutoID INTEGER PRIMARY KEY AUTOINCREMENT, UP_RemotePath TEXT);
+  UP_AutoID INTEGER PRIMARY KEY AUTOINCREMENT, UP_RemotePath TEXT COLLATE NOCASE);
 
 INSERT INTO LanguageName (LanguageName, LI_Cde, Visible, OrderNo) VALUES ('English', 1, '1', 1);
 INSERT INTO LiveUpdate (UP_RemotePath) VALUES ('http://localhost/Teldalor/LiveUpdate/');

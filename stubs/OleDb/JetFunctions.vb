@@ -40,7 +40,7 @@ Namespace Global.System.Data.OleDb
         Inherits SqliteFunction
         Public Overrides Function Invoke(ByVal args() As Object) As Object
             If IsDBNull(args(0)) Then Return DBNull.Value
-            Return CDbl(Convert.ToSingle(args(0)))
+            Return Convert.ToSingle(args(0))
         End Function
     End Class
 

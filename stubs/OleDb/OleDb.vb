@@ -99,10 +99,23 @@ Namespace Global.System.Data.OleDb
             Return New OleDbDataReader(table)
         End Function
 
+        ''' <summary>
+        ''' A column given by CSng(...) as name holds Single values, as Jet gives them; the schema's
+        ''' REAL columns are read as Single already.
+        ''' </summary>
         Friend Function Fill(ByVal table As DataTable) As DataTable
+            Dim read As New DataTable
             Using cmd As SqliteCommand = ToSqlite(), da As New SqliteDataAdapter(cmd)
-                da.Fill(table)
+                da.Fill(read)
             End Using
+            Dim singles As List(Of String) = (From m As Match In Regex.Matches(sql, "\bCSng\s*\([^()@']*\)\s*as\s+(\w+)", RegexOptions.IgnoreCase) Select m.Groups(1).Value).ToList()
+            For Each c As DataColumn In read.Columns
+                table.Columns.Add(c.ColumnName, If(singles.Contains(c.ColumnName, StringComparer.OrdinalIgnoreCase), GetType(Single), c.DataType))
+            Next
+            For Each r As DataRow In read.Rows
+                table.Rows.Add(r.ItemArray)
+            Next
+            table.AcceptChanges()
             Return table
         End Function
 
@@ -130,7 +143,11 @@ Namespace Global.System.Data.OleDb
             Return cmd
         End Function
 
+        ''' <summary>
+        ''' A Single is kept as the Double of its own text, so that cstr of 113.4 gives "113.4", as in Jet.
+        ''' </summary>
         Private Shared Function ToSqliteValue(ByVal value As Object) As Object
+            If TypeOf value Is Single Then Return CDbl(CDec(value))
             If TypeOf value Is Date Then
                 Return CDate(value).ToString("yyyy-MM-dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
             End If
