@@ -220,11 +220,11 @@ Public Class BGPrintReport
                     For i As Integer = 0 To DT.Rows.Count - 1
                         '補缺的資料
                         If i > 0 AndAlso DateDiff(DateInterval.Day, Convert.ToDateTime(DT.Rows(i - 1).Item("XAis")), Convert.ToDateTime(DT.Rows(i).Item("XAis"))) > 1 Then
-                            ' In this default branch the filler labels come from Convert.ToString
-                            ' of the date, while the data rows use transOSDate.
+                            ' In this default branch too the filler labels come from transOSDate,
+                            ' as the data rows do.
                             For s As Integer = 1 To DateDiff(DateInterval.Day, Convert.ToDateTime(DT.Rows(i - 1).Item("XAis")), Convert.ToDateTime(DT.Rows(i).Item("XAis"))) - 1
                                 temp = ""
-                                Scatterchart.AddPoint(Convert.ToString(DateAdd(DateInterval.Day, s, Convert.ToDateTime(DT.Rows(i - 1).Item("XAis")))), temp, 0.0F)
+                                Scatterchart.AddPoint(PublicFunction.transOSDate(DateAdd(DateInterval.Day, s, Convert.ToDateTime(DT.Rows(i - 1).Item("XAis")))), temp, 0.0F)
                             Next
                         End If
                         Dim DateStr As String = PublicFunction.transOSDate(DT.Rows(i).Item("MR_Date")) + " " + PublicFunction.transOSTime(DT.Rows(i).Item("MR_Time"))
@@ -530,6 +530,8 @@ Public Class BGPrintReport
 
         Dim ReportViewF As New Teldalor.ReportViewForm(BgChartReport)
         ReportViewF.ShowDialog()
+        ReportViewF.Dispose()
+        BgChartReport.Dispose()
         PB_OK.Focus()
     End Sub
 

@@ -178,7 +178,8 @@ Public Class BPPrintReport
                                 ScatterPic.AddAVGPoint(0, 0)
                             Next
                         End If
-                        tmpRound4To5 = PublicFunction.getRoundStatus(ScatterData1.Rows(ScatterRow)("MR_MProjCode").ToString)
+                        ' An average takes the rounding flag of the first reading in its own group.
+                        tmpRound4To5 = PublicFunction.getRoundStatus(ScatterData1.Rows.Cast(Of DataRow)().First(Function(r) r("XAis").Equals(ScatterAvgData1.Rows(ScatterRow)("XAis")))("MR_MProjCode").ToString)
                         ScatterPic.AddAVGPoint(PublicFunction.Round4To5(PublicFunction.chFormValue_BP(Convert.ToSingle(ScatterAvgData1.Rows(ScatterRow)("MR_Avg")), tmpRound4To5)), PublicFunction.Round4To5(PublicFunction.chFormValue_BP(Convert.ToSingle(ScatterAvgData1.Rows(ScatterRow)("MR_Avg2")), tmpRound4To5)))
                     Next
                 Case 2
@@ -217,7 +218,7 @@ Public Class BPPrintReport
                             Next
                         End If
 
-                        tmpRound4To5 = PublicFunction.getRoundStatus(ScatterData1.Rows(ScatterRow)("MR_MProjCode").ToString)
+                        tmpRound4To5 = PublicFunction.getRoundStatus(ScatterData1.Rows.Cast(Of DataRow)().First(Function(r) r("XAis").Equals(ScatterAvgData1.Rows(ScatterRow)("XAis")))("MR_MProjCode").ToString)
                         ScatterPic.AddAVGPoint(PublicFunction.Round4To5(PublicFunction.chFormValue_BP(Convert.ToSingle(ScatterAvgData1.Rows(ScatterRow)("MR_Avg")), tmpRound4To5)), PublicFunction.Round4To5(PublicFunction.chFormValue_BP(Convert.ToSingle(ScatterAvgData1.Rows(ScatterRow)("MR_Avg2")), tmpRound4To5)))
                         ScatterRow += 1
                     End While
@@ -261,7 +262,7 @@ Public Class BPPrintReport
                             Next
                         End If
 
-                        tmpRound4To5 = PublicFunction.getRoundStatus(ScatterData1.Rows(ScatterRow)("MR_MProjCode").ToString)
+                        tmpRound4To5 = PublicFunction.getRoundStatus(ScatterData1.Rows.Cast(Of DataRow)().First(Function(r) r("XAis").Equals(ScatterAvgData1.Rows(ScatterRow)("XAis")))("MR_MProjCode").ToString)
                         ScatterPic.AddAVGPoint(PublicFunction.Round4To5(PublicFunction.chFormValue_BP(Convert.ToSingle(ScatterAvgData1.Rows(ScatterRow)("MR_Avg")), tmpRound4To5)), _
                                                PublicFunction.Round4To5(PublicFunction.chFormValue_BP(Convert.ToSingle(ScatterAvgData1.Rows(ScatterRow)("MR_Avg2")), tmpRound4To5)))
                     Next
@@ -627,6 +628,8 @@ Public Class BPPrintReport
         ' that.
         Dim ViewReport As New ReportViewForm(TestReport)
         ViewReport.ShowDialog()
+        ViewReport.Dispose()
+        TestReport.Dispose()
 
         PB_OK.Focus()
     End Sub

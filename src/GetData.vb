@@ -36,7 +36,8 @@ Public Class GetData
 
         Try
             Dim dbAcc As New DBAccess_OleDB(DataDb)
-            Dim sDel As String = "Delete from UserProfile where UP_Name = '" & SqlText(UserName) & "'"
+            Dim sDel As String = "Delete from UserProfile where UP_Name = '" & SqlText(UserName) & "'" & _
+                                 " and not exists (select * from MResult where MR_UserID = UP_UserID)"
 
             dbAcc.ExecuteCmd(sDel)
 
@@ -349,11 +350,11 @@ Public Class GetData
             ' MR_Value1 before any conversion. Example: T1 = 38 and T2 = 36 add "MR_Value1 <= 38
             ' and MR_Value1 >= 36".
             If T1 <> 0 AndAlso T2 = 0 Then
-                sSelect = sSelect & " and MR_Value1 > " & T1
+                sSelect = sSelect & " and MR_Value1 > " & T1.ToString(Globalization.CultureInfo.InvariantCulture)
             ElseIf T1 = 0 AndAlso T2 <> 0 Then
-                sSelect = sSelect & " and MR_Value1 < " & T2
+                sSelect = sSelect & " and MR_Value1 < " & T2.ToString(Globalization.CultureInfo.InvariantCulture)
             ElseIf T1 <> 0 AndAlso T2 <> 0 Then
-                sSelect = sSelect & " and MR_Value1 <= " & T1 & " and MR_Value1 >= " & T2
+                sSelect = sSelect & " and MR_Value1 <= " & T1.ToString(Globalization.CultureInfo.InvariantCulture) & " and MR_Value1 >= " & T2.ToString(Globalization.CultureInfo.InvariantCulture)
             End If
 
             BPSTData = dbAcc.GetDataTable(sSelect)
@@ -728,6 +729,7 @@ Public Class GetData
             If Reader.Read Then
                 Str = Reader.GetString(0)
             End If
+            Reader.Close()
             Return Str
 
         Catch ex As Exception
@@ -751,6 +753,7 @@ Public Class GetData
             If reader.Read Then
                 str = reader.GetString(0)
             End If
+            reader.Close()
             Return str
         Catch ex As Exception
 
@@ -774,6 +777,7 @@ Public Class GetData
             If Reader.Read Then
                 IsHID = Reader.GetBoolean(0)
             End If
+            Reader.Close()
             Return IsHID
 
         Catch ex As Exception
@@ -793,6 +797,7 @@ Public Class GetData
             If Reader.Read Then
                 UserNo = Convert.ToInt32(Reader.GetValue(0))
             End If
+            Reader.Close()
             Return UserNo
 
         Catch ex As Exception
@@ -821,6 +826,7 @@ Public Class GetData
 
                 UserNo = Convert.ToInt32(Reader.GetValue(0))
             End If
+            Reader.Close()
 
             Return UserNo
 
@@ -854,6 +860,7 @@ Public Class GetData
                 Str = Reader.GetString(0)
 
             End If
+            Reader.Close()
 
             Return Str
 
@@ -889,6 +896,7 @@ Public Class GetData
                 Str = Reader.GetString(0)
 
             End If
+            Reader.Close()
 
             Return Str
 
@@ -919,6 +927,7 @@ Public Class GetData
                 Str = Reader.GetString(0)
 
             End If
+            Reader.Close()
 
             Return Str
 
@@ -2183,7 +2192,7 @@ Public Class GetData
                 Dim MRValue As New Decimal(myValue)
                 Dim MRStatic As Double = MRValue
                 ' T1 and T2 are compared here with the converted value, not the stored MR_Value1.
-                ' Only the three branches below add values to BGData.
+                ' Zero means an unset bound, and with both zero every reading is added.
                 If T1 <> 0 AndAlso T2 = 0 Then
                     If (MRStatic > T1) Then
                         BGData.Add(myValue)
@@ -2196,6 +2205,8 @@ Public Class GetData
                     If (MRStatic <= T1) AndAlso (MRStatic >= T2) Then
                         BGData.Add(myValue)
                     End If
+                Else
+                    BGData.Add(myValue)
                 End If
             Next
 
@@ -2468,6 +2479,7 @@ Public Class GetData
                 ' found".
                 iCount = Convert.ToInt16(Reader.GetValue(0))
             End If
+            Reader.Close()
 
             If iCount > 0 Then
                 Return True
@@ -2500,6 +2512,7 @@ Public Class GetData
             If Reader.Read Then
                 iCount = Convert.ToInt16(Reader.GetValue(0))
             End If
+            Reader.Close()
 
             If iCount > 0 Then
                 Return True
@@ -2537,6 +2550,7 @@ Public Class GetData
             If Reader.Read Then
                 iCount = Convert.ToInt16(Reader.GetValue(0))
             End If
+            Reader.Close()
 
             If iCount > 0 Then
                 Return False
@@ -2575,6 +2589,7 @@ Public Class GetData
                 If Reader.Read Then
                     iCount = Convert.ToInt16(Reader.GetValue(0))
                 End If
+                Reader.Close()
 
                 If iCount > 0 Then
                     Return True
@@ -2619,6 +2634,7 @@ Public Class GetData
                 iCount = Convert.ToInt32(Reader.GetValue(0))
 
             End If
+            Reader.Close()
 
             If iCount > 0 Then
                 Return False
@@ -2664,6 +2680,7 @@ Public Class GetData
                 iCount = Convert.ToInt16(Reader.GetValue(0))
 
             End If
+            Reader.Close()
 
             Return iCount
 
@@ -3087,6 +3104,7 @@ Public Class GetData
         If Reader.Read Then
             iCount = Convert.ToInt16(Reader.GetValue(0))
         End If
+        Reader.Close()
 
         If iCount > 0 Then
             Return True

@@ -82,6 +82,7 @@ Public Class DataRuleTests
             counts.Add(n)
         Next
         Assert.Equal({"4", "1", "2", "1", "2"}, counts)
+        Assert.Equal(4.0F, data.getBGReportSTData_mmol(Today, Today, 0, True, 0, 0).Rows(0)("VCOU"))
         AddBPWeek()
         Dim sql As New List(Of Double)
         For Each band As Integer() In {New Integer() {0, 0}, New Integer() {140, 0}, New Integer() {140, 90}, New Integer() {0, 90}}
@@ -119,6 +120,15 @@ Public Class DataRuleTests
         AddUser("U3", "bram")
         Assert.True(data.ifUserNameExist("alice"))
         Assert.Equal({"Alice", "Bob", "bram"}, data.getUserName().Rows.Cast(Of DataRow).Select(Function(r) r("UP_Name").ToString).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub OnlyAUserWithoutReadingsIsDeleted()
+        AddBGWeek()
+        AddUser("U2", "Bob")
+        data.DeleteUsers("Alice")
+        data.DeleteUsers("Bob")
+        Assert.Equal({"Alice"}, data.getUserName().Rows.Cast(Of DataRow).Select(Function(r) r("UP_Name").ToString).ToArray())
     End Sub
 
     <Fact>

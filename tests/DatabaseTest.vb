@@ -108,19 +108,29 @@ Public MustInherit Class DatabaseTest
     ''' </summary>
     Protected Shared Function ClickOK(ByVal button As PictureBox) As CrystalDecisions.CrystalReports.Engine.ReportDocument
         Dim shown As CrystalDecisions.CrystalReports.Engine.ReportDocument = Nothing
-        Dim t As New Timer With {.Interval = 100}
-        AddHandler t.Tick, Sub()
-                               For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                   If TypeOf f Is ReportViewForm Then
-                                       shown = CType(CType(f, ReportViewForm).CrystalReportViewer1.ReportSource, CrystalDecisions.CrystalReports.Engine.ReportDocument)
-                                   End If
-                                   If Not TypeOf f Is MainForm Then f.Close()
-                               Next
-                           End Sub
-        t.Start()
-        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(button, {EventArgs.Empty})
-        t.Dispose()
+        CloseDialogs(Function() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(button, {EventArgs.Empty}),
+                     Sub(f) If TypeOf f Is ReportViewForm Then shown = CType(CType(f, ReportViewForm).CrystalReportViewer1.ReportSource, CrystalDecisions.CrystalReports.Engine.ReportDocument))
         Return shown
+    End Function
+
+    ''' <summary>
+    ''' Runs the call while a timer closes every window it opens (a viewer or a MessageBox), after
+    ''' handing each one to seen.
+    ''' </summary>
+    Protected Shared Function CloseDialogs(Of T)(ByVal run As Func(Of T), Optional ByVal seen As Action(Of Form) = Nothing) As T
+        Dim timer As New Timer With {.Interval = 100}
+        AddHandler timer.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                       If seen IsNot Nothing Then seen(f)
+                                       If Not TypeOf f Is MainForm Then f.Close()
+                                   Next
+                               End Sub
+        timer.Start()
+        Try
+            Return run()
+        Finally
+            timer.Dispose()
+        End Try
     End Function
 
     Protected Shared Function Param(ByVal report As CrystalDecisions.CrystalReports.Engine.ReportDocument, ByVal name As String) As Object

@@ -160,6 +160,12 @@ Public Class JobTests
         Assert.Equal({"2", "37.25", "38.00", "36.50", "1.06"}, {n, avg, max, min, sd})
         Dim st As DataRow = data.getThermoReportSTData(Today, Today, Today, Today, True, True, 370, 0).Rows(0)
         Assert.Equal({1.0, 380.0}, {Convert.ToDouble(st("VCOU")), Convert.ToDouble(st("VMAX"))})
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Assert.Equal(1.0, Convert.ToDouble(CloseDialogs(Function() data.getThermoReportSTData(Today, Today, Today, Today, True, True, 372.5F, 0)).Rows(0)("VCOU")))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = MainForm.OriginalCulture
+        End Try
         Assert.Equal(2, data.getThermoChartScatterData1(GetData.ChartGroup.MTime, "en", Today, Today, Today, Today, False, True).Rows.Count)
         Dim avgs As DataTable = data.getThermoChartScatterAVGData1(GetData.ChartGroup.MDate, "en", Today, Today, Today, Today, False, True)
         Assert.Equal(372.5, Convert.ToDouble(avgs.Rows(0)("MR_Avg")))

@@ -1,9 +1,11 @@
 ' STAND-IN, not Crystal Reports, which cannot be had here. A report document only keeps what the
 ' program gives it (the data set and the parameter values) for CrystalReportViewer to show; there
-' are no report layouts.
+' are no report layouts. Like the real one it is a component, which the program disposes.
 Namespace Global.CrystalDecisions.CrystalReports.Engine
 
     Public Class ReportDocument
+        Inherits ComponentModel.Component
+
         Friend DataSource As DataSet
         Friend ReadOnly ParameterValues As New List(Of KeyValuePair(Of String, Object))
 

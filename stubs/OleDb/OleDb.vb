@@ -200,5 +200,9 @@ Namespace Global.System.Data.OleDb
         Public Function GetBoolean(ByVal ordinal As Integer) As Boolean
             Return Convert.ToBoolean(GetValue(ordinal))
         End Function
+
+        Public Sub Close()
+            rows.Close()
+        End Sub
     End Class
 End Namespace
