@@ -1,11 +1,11 @@
 ''' <summary>
-''' One short test a job (J1 to J17 of the scope), each from its start.
+''' One short test a job, each from its start.
 ''' </summary>
 Public Class JobTests
     Inherits DatabaseTest
 
     <Fact>
-    Public Sub J1_MainFormListsUsersAndOpensBothReportScreens()
+    Public Sub MainFormListsUsersAndOpensBothReportScreens()
         AddUser("U1", "Bob")
         AddUser("U2", "Alice")
         Dim f As MainForm = OpenMain(1)
@@ -25,7 +25,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J2_BGReportOfTheLastSevenDays()
+    Public Sub BGReportOfTheLastSevenDays()
         AddBGWeek()
         Dim f As MainForm = OpenMain(0)
         Dim report = ClickOK(CType(f.TP_BG.Controls(0), BGPrintReport).PB_OK)
@@ -41,7 +41,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J3_BPReportOfTheLastSevenDays()
+    Public Sub BPReportOfTheLastSevenDays()
         AddBPWeek()
         Dim f As MainForm = OpenMain(1)
         Dim report = ClickOK(CType(f.TP_BP.Controls(0), BPPrintReport).PB_OK)
@@ -56,7 +56,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J4_UserProfileTargetsAndSlotsComeBackAsWritten()
+    Public Sub UserProfileTargetsAndSlotsComeBackAsWritten()
         Dim data As New GetData
         Assert.True(PublicFunction.showAddNew())
         AddUser()
@@ -90,7 +90,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J5_UserSettingsAndMeterBinding()
+    Public Sub UserSettingsAndMeterBinding()
         Dim data As New GetData
         AddUser()
         Assert.Equal(1, data.AddUserSystemSet(Params("US_UserID", "U1", "US_Lang", 1, "US_BGUnit", 1, "US_Meter", 6, "US_UserNo", 1,
@@ -108,7 +108,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J6_BGReadingsAreAddedEditedFoundAndDeleted()
+    Public Sub BGReadingsAreAddedEditedFoundAndDeleted()
         AddUser()
         Dim data As New GetData("U1")
         Assert.Equal(1, data.AddGBData("U1", Params("MR_Date", Today, "MR_Time", Clock(7, 30), "MR_Slot", 1, "MR_Value1", 120, "MR_Note", "fasting")))
@@ -126,7 +126,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J7_BPReadingsAndTheirStatistics()
+    Public Sub BPReadingsAndTheirStatistics()
         AddBPWeek()
         Dim data As New GetData("U1")
         Dim rows As DataTable = data.getBPData(Today, Today, Today, Today, True, True)
@@ -144,7 +144,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J8_ThermometerReadings()
+    Public Sub ThermometerReadings()
         AddUser()
         Dim data As New GetData("U1")
         For Each r As Object() In {New Object() {Today, Clock(8, 0), 365}, New Object() {Today, Clock(20, 0), 380}}
@@ -172,7 +172,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J9_BGChartAndStatisticsQueries()
+    Public Sub BGChartAndStatisticsQueries()
         AddBGWeek()
         Dim data As New GetData("U1")
         Dim from As Date = Today.AddDays(-7)
@@ -195,7 +195,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J10_ListsAndLabels()
+    Public Sub ListsAndLabels()
         Dim data As New GetData
         Assert.Equal(9, data.getSlotItem("en", 1).Rows.Count)
         Assert.Equal(8, data.getSlotItem("en", 2).Rows.Count)
@@ -212,7 +212,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J11_Meters()
+    Public Sub Meters()
         Dim data As New GetData
         Assert.Equal(6, data.getMeterInfo().Rows.Count)
         Assert.Equal("TD3261", data.getMeterID("TD-3261"))
@@ -231,12 +231,12 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J12_UpdateLocationPointsAtThisMachine()
+    Public Sub UpdateLocationPointsAtThisMachine()
         Assert.Equal("http://localhost/Teldalor/LiveUpdate/", New GetData().GetLiveUpdateRemotePath())
     End Sub
 
     <Fact>
-    Public Sub J13_NumberEntryChecks()
+    Public Sub NumberEntryChecks()
         Dim typed As String = "5.5"
         Assert.True(PublicFunction.IsNumeric(typed))
         Assert.Equal("5.5", PublicFunction.UintCulture("5,5"))
@@ -247,7 +247,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J14_UnitConversionAndRounding()
+    Public Sub UnitConversionAndRounding()
         Assert.Equal(100.0F, PublicFunction.chFormValue_BG(100))
         Assert.Equal(125.0F, PublicFunction.chFormValue_BP(125, True))
         Assert.Equal(36.5F, PublicFunction.chFormValue_Thermo(365))
@@ -261,7 +261,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J15_DisplayOfReadingsAndDates()
+    Public Sub DisplayOfReadingsAndDates()
         Assert.Equal("100", PublicFunction.setBGDisplay(100, True))
         Assert.Equal("15.6", PublicFunction.setKetoneDisplay(45))
         Assert.Equal(1, PublicFunction.getBGUnit())
@@ -271,14 +271,14 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J16_Statistics()
+    Public Sub StatisticsOfTwoReadings()
         Dim s As PublicFunction.Statistics = PublicFunction.calStatistics(New List(Of Single) From {4, 2})
         Assert.Equal({2.0F, 3.0F, 4.0F, 2.0F}, {s.Count, s.AVG, s.MAX, s.MIN})
         Assert.Equal(1.414, s.STD, 3)
     End Sub
 
     <Fact>
-    Public Sub J17_PickerLookup()
+    Public Sub PickerLookup()
         Dim panel As New TableLayoutPanel
         Dim picker As New DateTimePicker With {.Name = "DTP_Time1"}
         panel.Controls.Add(New Label With {.Name = "Label1"})
