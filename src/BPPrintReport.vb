@@ -55,42 +55,42 @@ Public Class BPPrintReport
         Try
 
             '----------AVG 所選的條件--------------------
-            Dim TIType1 As Boolean
-            ' TIType1 is True only when RadioButton1 is checked and ComboBox1 holds 5. Every other
-            ' combination gives False.
+            Dim ifAllDate As Boolean
+            ' ifAllDate is True only when RadioButton1 is checked and ComboBox1 holds 5. Every
+            ' other combination gives False.
             If BpDataCondition1.RadioButton1.Checked = True Then
                 If (Convert.ToInt32(BpDataCondition1.ComboBox1.SelectedValue)) = 5 Then
-                    TIType1 = True
+                    ifAllDate = True
                 Else
-                    TIType1 = False
+                    ifAllDate = False
                 End If
             Else
-                TIType1 = False
+                ifAllDate = False
             End If
 
             '----------Option 所選的日期--------------------
-            Dim BGFrom As DateTime = BpDataCondition1.DTP_BGFrom.Value.Date
+            Dim dateFrom As DateTime = BpDataCondition1.DTP_BGFrom.Value.Date
             ' Both range ends keep only the date part. Time-of-day filtering is passed separately
-            ' through BGTimeFrom and BGTimeTo.
-            Dim BGTo As DateTime = BpDataCondition1.DTP_BGTo.Value.Date
+            ' through timeFrom and timeTo.
+            Dim dateTo As DateTime = BpDataCondition1.DTP_BGTo.Value.Date
 
             '----------Weekday，開始與結束時間-------------
-            Dim wType1 As Boolean
-            ' wType1 is True only when RadioButton3 is checked and ComboBox2 holds 0. Every other
-            ' combination gives False.
+            Dim ifAllTime As Boolean
+            ' ifAllTime is True only when RadioButton3 is checked and ComboBox2 holds 0. Every
+            ' other combination gives False.
             If BpDataCondition1.RadioButton3.Checked = True Then
                 If (Convert.ToInt32(BpDataCondition1.ComboBox2.SelectedValue)) = 0 Then
-                    wType1 = True
+                    ifAllTime = True
                 Else
-                    wType1 = False
+                    ifAllTime = False
                 End If
             Else
-                wType1 = False
+                ifAllTime = False
             End If
             ' The pickers' full Value is passed, date part included. Only the code receiving it
             ' decides which part is used.
-            Dim BGTimeFrom As DateTime = BpDataCondition1.DateTimePicker1.Value
-            Dim BGTimeTo As DateTime = BpDataCondition1.DateTimePicker2.Value
+            Dim timeFrom As DateTime = BpDataCondition1.DateTimePicker1.Value
+            Dim timeTo As DateTime = BpDataCondition1.DateTimePicker2.Value
 
 
             '----------Creation Chart-----------------
@@ -128,17 +128,17 @@ Public Class BPPrintReport
             '----Set scatter data
             Dim sdata As New GetData(UserID)
             ' This is overwritten from each row before it is used.
-            Dim tmpRound4To5 As Boolean = True
+            Dim roundStatus As Boolean = True
 
             ' Values 3, 2 and 1 pick the MWeek, MTime and MDate groupings. Any other value adds no
             ' points, but the chart is still drawn with its targets.
             Select Case Convert.ToInt32(BpChartGroupComboBox1.ComboBox1.SelectedValue)
                 Case 3
                     ScatterPic.XLabel = PublicFunction.getGroupContext(Lang, "BPChartGroup", 3)
-                    Dim ScatterData1 As DataTable = sdata.getBPChartScatterData1(GetData.ChartGroup.MWeek, Lang, BGFrom, BGTo, BGTimeFrom, BGTimeTo, TIType1, wType1)
+                    Dim ScatterData1 As DataTable = sdata.getBPChartScatterData1(GetData.ChartGroup.MWeek, Lang, dateFrom, dateTo, timeFrom, timeTo, ifAllDate, ifAllTime)
                     Dim ScatterRow As Integer
                     For ScatterRow = 0 To ScatterData1.Rows.Count - 1
-                        Dim tmpName As String
+                        Dim pointName As String
 
                         ' In weekday grouping, rows are expected in ascending weekday-code order.
                         ' When two neighbouring rows skip codes, a blank point is added for each
@@ -149,25 +149,24 @@ Public Class BPPrintReport
                             Dim dayDiff As Integer = PublicFunction.getGroupCde(Lang, "WeekDayName", ScatterData1.Rows(ScatterRow)("XAis").ToString()) - PublicFunction.getGroupCde(Lang, "WeekDayName", ScatterData1.Rows(ScatterRow - 1)("XAis").ToString()) - 1
 
                             For I = 1 To dayDiff
-                                tmpName = ""
                                 Dim xName As String = PublicFunction.getGroupContext(Lang, "WeekDayName", (PublicFunction.getGroupCde(Lang, "WeekDayName", ScatterData1.Rows(ScatterRow - 1)("XAis").ToString()) + I))
 
-                                ScatterPic.AddPoint(xName, tmpName, 0, 0)
+                                ScatterPic.AddPoint(xName, "", 0, 0)
                             Next
                         End If
                         ' The point's name is the reading's own date and time. Placeholder points
                         ' get an empty name instead.
-                        tmpName = PublicFunction.transOSDate(ScatterData1.Rows(ScatterRow)("MR_Date")) + " " + PublicFunction.transOSTime(ScatterData1.Rows(ScatterRow)("MR_Time"))
+                        pointName = PublicFunction.transOSDate(ScatterData1.Rows(ScatterRow)("MR_Date")) + " " + PublicFunction.transOSTime(ScatterData1.Rows(ScatterRow)("MR_Time"))
                         ' The rounding flag is taken per reading from MR_MProjCode. It then
                         ' decides how chFormValue_BP converts both values before Round4To5.
-                        tmpRound4To5 = PublicFunction.getRoundStatus(ScatterData1.Rows(ScatterRow)("MR_MProjCode").ToString)
-                        ScatterPic.AddPoint(ScatterData1.Rows(ScatterRow)("XAis").ToString, tmpName, _
-                                                PublicFunction.Round4To5(PublicFunction.chFormValue_BP(Convert.ToSingle(ScatterData1.Rows(ScatterRow)("MR_Value1")), tmpRound4To5)), _
-                                                PublicFunction.Round4To5(PublicFunction.chFormValue_BP(Convert.ToSingle(ScatterData1.Rows(ScatterRow)("MR_Value2")), tmpRound4To5)))
+                        roundStatus = PublicFunction.getRoundStatus(ScatterData1.Rows(ScatterRow)("MR_MProjCode").ToString)
+                        ScatterPic.AddPoint(ScatterData1.Rows(ScatterRow)("XAis").ToString, pointName, _
+                                                PublicFunction.Round4To5(PublicFunction.chFormValue_BP(Convert.ToSingle(ScatterData1.Rows(ScatterRow)("MR_Value1")), roundStatus)), _
+                                                PublicFunction.Round4To5(PublicFunction.chFormValue_BP(Convert.ToSingle(ScatterData1.Rows(ScatterRow)("MR_Value2")), roundStatus)))
                     Next
 
 
-                    Dim ScatterAvgData1 As DataTable = sdata.getBPChartScatterAVGData1(GetData.ChartGroup.MWeek, Lang, BGFrom, BGTo, BGTimeFrom, BGTimeTo, TIType1, wType1)
+                    Dim ScatterAvgData1 As DataTable = sdata.getBPChartScatterAVGData1(GetData.ChartGroup.MWeek, Lang, dateFrom, dateTo, timeFrom, timeTo, ifAllDate, ifAllTime)
                     For ScatterRow = 0 To ScatterAvgData1.Rows.Count - 1
                         ' AddAVGPoint takes no x label, so its series is padded with (0, 0) at the
                         ' same gaps as the scatter loop above.
@@ -179,35 +178,34 @@ Public Class BPPrintReport
                             Next
                         End If
                         ' An average takes the rounding flag of the first reading in its own group.
-                        tmpRound4To5 = PublicFunction.getRoundStatus(ScatterData1.Rows.Cast(Of DataRow)().First(Function(r) r("XAis").Equals(ScatterAvgData1.Rows(ScatterRow)("XAis")))("MR_MProjCode").ToString)
-                        ScatterPic.AddAVGPoint(PublicFunction.Round4To5(PublicFunction.chFormValue_BP(Convert.ToSingle(ScatterAvgData1.Rows(ScatterRow)("MR_Avg")), tmpRound4To5)), PublicFunction.Round4To5(PublicFunction.chFormValue_BP(Convert.ToSingle(ScatterAvgData1.Rows(ScatterRow)("MR_Avg2")), tmpRound4To5)))
+                        roundStatus = PublicFunction.getRoundStatus(ScatterData1.Rows.Cast(Of DataRow)().First(Function(r) r("XAis").Equals(ScatterAvgData1.Rows(ScatterRow)("XAis")))("MR_MProjCode").ToString)
+                        ScatterPic.AddAVGPoint(PublicFunction.Round4To5(PublicFunction.chFormValue_BP(Convert.ToSingle(ScatterAvgData1.Rows(ScatterRow)("MR_Avg")), roundStatus)), PublicFunction.Round4To5(PublicFunction.chFormValue_BP(Convert.ToSingle(ScatterAvgData1.Rows(ScatterRow)("MR_Avg2")), roundStatus)))
                     Next
                 Case 2
 
                     ScatterPic.XLabel = PublicFunction.getGroupContext(Lang, "BPChartGroup", 2)
-                    Dim ScatterData1 As DataTable = sdata.getBPChartScatterData1(GetData.ChartGroup.MTime, Lang, BGFrom, BGTo, BGTimeFrom, BGTimeTo, TIType1, wType1)
+                    Dim ScatterData1 As DataTable = sdata.getBPChartScatterData1(GetData.ChartGroup.MTime, Lang, dateFrom, dateTo, timeFrom, timeTo, ifAllDate, ifAllTime)
                     Dim ScatterRow As Integer = 0
                     While ScatterRow <= ScatterData1.Rows.Count - 1
-                        Dim tmpName As String
+                        Dim pointName As String
                         ' In time grouping, XAis is read as an integer and gaps are filled one
                         ' step at a time. Example: 7 then 10 gives dayDiff 2 and blank points
                         ' labelled "8" and "9".
                         If ScatterRow > 0 AndAlso (Convert.ToInt32(ScatterData1.Rows(ScatterRow)("XAis")) - Convert.ToInt32(ScatterData1.Rows(ScatterRow - 1)("XAis"))) > 1 Then
                             Dim dayDiff As Integer = Convert.ToInt32(ScatterData1.Rows(ScatterRow)("XAis")) - Convert.ToInt32(ScatterData1.Rows(ScatterRow - 1)("XAis")) - 1
                             For I = 1 To dayDiff
-                                tmpName = ""
-                                ScatterPic.AddPoint(Convert.ToString(Convert.ToInt32(ScatterData1.Rows(ScatterRow - 1)("XAis")) + I), tmpName, 0, 0)
+                                ScatterPic.AddPoint(Convert.ToString(Convert.ToInt32(ScatterData1.Rows(ScatterRow - 1)("XAis")) + I), "", 0, 0)
                             Next
                         End If
-                        tmpName = PublicFunction.transOSDate(ScatterData1.Rows(ScatterRow)("MR_Date")) + " " + PublicFunction.transOSTime(ScatterData1.Rows(ScatterRow)("MR_Time"))
-                        tmpRound4To5 = PublicFunction.getRoundStatus(ScatterData1.Rows(ScatterRow)("MR_MProjCode").ToString)
-                        ScatterPic.AddPoint(ScatterData1.Rows(ScatterRow)("XAis").ToString, tmpName, _
-                                                PublicFunction.Round4To5(PublicFunction.chFormValue_BP(Convert.ToSingle(ScatterData1.Rows(ScatterRow)("MR_Value1")), tmpRound4To5)), _
-                                                PublicFunction.Round4To5(PublicFunction.chFormValue_BP(Convert.ToSingle(ScatterData1.Rows(ScatterRow)("MR_Value2")), tmpRound4To5)))
+                        pointName = PublicFunction.transOSDate(ScatterData1.Rows(ScatterRow)("MR_Date")) + " " + PublicFunction.transOSTime(ScatterData1.Rows(ScatterRow)("MR_Time"))
+                        roundStatus = PublicFunction.getRoundStatus(ScatterData1.Rows(ScatterRow)("MR_MProjCode").ToString)
+                        ScatterPic.AddPoint(ScatterData1.Rows(ScatterRow)("XAis").ToString, pointName, _
+                                                PublicFunction.Round4To5(PublicFunction.chFormValue_BP(Convert.ToSingle(ScatterData1.Rows(ScatterRow)("MR_Value1")), roundStatus)), _
+                                                PublicFunction.Round4To5(PublicFunction.chFormValue_BP(Convert.ToSingle(ScatterData1.Rows(ScatterRow)("MR_Value2")), roundStatus)))
                         ScatterRow += 1
                     End While
 
-                    Dim ScatterAvgData1 As DataTable = sdata.getBPChartScatterAVGData1(GetData.ChartGroup.MTime, Lang, BGFrom, BGTo, BGTimeFrom, BGTimeTo, TIType1, wType1)
+                    Dim ScatterAvgData1 As DataTable = sdata.getBPChartScatterAVGData1(GetData.ChartGroup.MTime, Lang, dateFrom, dateTo, timeFrom, timeTo, ifAllDate, ifAllTime)
                     ScatterRow = 0
                     While ScatterRow <= ScatterAvgData1.Rows.Count - 1
                         ' Pads the average series at the same integer gaps as the scatter series.
@@ -218,18 +216,18 @@ Public Class BPPrintReport
                             Next
                         End If
 
-                        tmpRound4To5 = PublicFunction.getRoundStatus(ScatterData1.Rows.Cast(Of DataRow)().First(Function(r) r("XAis").Equals(ScatterAvgData1.Rows(ScatterRow)("XAis")))("MR_MProjCode").ToString)
-                        ScatterPic.AddAVGPoint(PublicFunction.Round4To5(PublicFunction.chFormValue_BP(Convert.ToSingle(ScatterAvgData1.Rows(ScatterRow)("MR_Avg")), tmpRound4To5)), PublicFunction.Round4To5(PublicFunction.chFormValue_BP(Convert.ToSingle(ScatterAvgData1.Rows(ScatterRow)("MR_Avg2")), tmpRound4To5)))
+                        roundStatus = PublicFunction.getRoundStatus(ScatterData1.Rows.Cast(Of DataRow)().First(Function(r) r("XAis").Equals(ScatterAvgData1.Rows(ScatterRow)("XAis")))("MR_MProjCode").ToString)
+                        ScatterPic.AddAVGPoint(PublicFunction.Round4To5(PublicFunction.chFormValue_BP(Convert.ToSingle(ScatterAvgData1.Rows(ScatterRow)("MR_Avg")), roundStatus)), PublicFunction.Round4To5(PublicFunction.chFormValue_BP(Convert.ToSingle(ScatterAvgData1.Rows(ScatterRow)("MR_Avg2")), roundStatus)))
                         ScatterRow += 1
                     End While
                 Case 1
 
                     ScatterPic.XLabel = PublicFunction.getGroupContext(Lang, "BPChartGroup", 1)
-                    Dim ScatterData1 As DataTable = sdata.getBPChartScatterData1(GetData.ChartGroup.MDate, Lang, BGFrom, BGTo, BGTimeFrom, BGTimeTo, TIType1, wType1)
+                    Dim ScatterData1 As DataTable = sdata.getBPChartScatterData1(GetData.ChartGroup.MDate, Lang, dateFrom, dateTo, timeFrom, timeTo, ifAllDate, ifAllTime)
                     Dim ScatterRow As Integer
 
                     For ScatterRow = 0 To ScatterData1.Rows.Count - 1
-                        Dim tmpName As String
+                        Dim pointName As String
                         ' In date grouping, the gap is counted in whole days between neighbouring
                         ' XAis dates. Example: day 3 then day 6 gives a DateDiff of 3, a dayDiff
                         ' of 2, and blank points for days 4 and 5.
@@ -238,21 +236,20 @@ Public Class BPPrintReport
                             ' Long.
                             Dim dayDiff As Long = DateDiff(DateInterval.Day, Convert.ToDateTime(ScatterData1.Rows(ScatterRow - 1)("XAis")), Convert.ToDateTime(ScatterData1.Rows(ScatterRow)("XAis"))) - 1
                             For I = 1 To dayDiff
-                                tmpName = ""
                                 ' Placeholder labels go through transOSDate, as the real labels at
                                 ' the AddPoint call below do, so both kinds of x label share one
                                 ' format.
-                                ScatterPic.AddPoint(PublicFunction.transOSDate(DateAdd(DateInterval.Day, I, Convert.ToDateTime(ScatterData1.Rows(ScatterRow - 1)("XAis")))), tmpName, 0, 0)
+                                ScatterPic.AddPoint(PublicFunction.transOSDate(DateAdd(DateInterval.Day, I, Convert.ToDateTime(ScatterData1.Rows(ScatterRow - 1)("XAis")))), "", 0, 0)
                             Next
                         End If
-                        tmpName = PublicFunction.transOSDate(ScatterData1.Rows(ScatterRow)("MR_Date")) + " " + PublicFunction.transOSTime(ScatterData1.Rows(ScatterRow)("MR_Time"))
-                        tmpRound4To5 = PublicFunction.getRoundStatus(ScatterData1.Rows(ScatterRow)("MR_MProjCode").ToString)
-                        ScatterPic.AddPoint(PublicFunction.transOSDate(ScatterData1.Rows(ScatterRow)("XAis")), tmpName, _
-                                                PublicFunction.Round4To5(PublicFunction.chFormValue_BP(Convert.ToSingle(ScatterData1.Rows(ScatterRow)("MR_Value1")), tmpRound4To5)), _
-                                                PublicFunction.Round4To5(PublicFunction.chFormValue_BP(Convert.ToSingle(ScatterData1.Rows(ScatterRow)("MR_Value2")), tmpRound4To5)))
+                        pointName = PublicFunction.transOSDate(ScatterData1.Rows(ScatterRow)("MR_Date")) + " " + PublicFunction.transOSTime(ScatterData1.Rows(ScatterRow)("MR_Time"))
+                        roundStatus = PublicFunction.getRoundStatus(ScatterData1.Rows(ScatterRow)("MR_MProjCode").ToString)
+                        ScatterPic.AddPoint(PublicFunction.transOSDate(ScatterData1.Rows(ScatterRow)("XAis")), pointName, _
+                                                PublicFunction.Round4To5(PublicFunction.chFormValue_BP(Convert.ToSingle(ScatterData1.Rows(ScatterRow)("MR_Value1")), roundStatus)), _
+                                                PublicFunction.Round4To5(PublicFunction.chFormValue_BP(Convert.ToSingle(ScatterData1.Rows(ScatterRow)("MR_Value2")), roundStatus)))
                     Next
 
-                    Dim ScatterAvgData1 As DataTable = sdata.getBPChartScatterAVGData1(GetData.ChartGroup.MDate, Lang, BGFrom, BGTo, BGTimeFrom, BGTimeTo, TIType1, wType1)
+                    Dim ScatterAvgData1 As DataTable = sdata.getBPChartScatterAVGData1(GetData.ChartGroup.MDate, Lang, dateFrom, dateTo, timeFrom, timeTo, ifAllDate, ifAllTime)
                     For ScatterRow = 0 To ScatterAvgData1.Rows.Count - 1
                         ' Pads the average series at the same day gaps as the scatter series.
                         If ScatterRow > 0 AndAlso DateDiff(DateInterval.Day, Convert.ToDateTime(ScatterAvgData1.Rows(ScatterRow - 1)("XAis")), Convert.ToDateTime(ScatterAvgData1.Rows(ScatterRow)("XAis"))) > 1 Then
@@ -262,9 +259,9 @@ Public Class BPPrintReport
                             Next
                         End If
 
-                        tmpRound4To5 = PublicFunction.getRoundStatus(ScatterData1.Rows.Cast(Of DataRow)().First(Function(r) r("XAis").Equals(ScatterAvgData1.Rows(ScatterRow)("XAis")))("MR_MProjCode").ToString)
-                        ScatterPic.AddAVGPoint(PublicFunction.Round4To5(PublicFunction.chFormValue_BP(Convert.ToSingle(ScatterAvgData1.Rows(ScatterRow)("MR_Avg")), tmpRound4To5)), _
-                                               PublicFunction.Round4To5(PublicFunction.chFormValue_BP(Convert.ToSingle(ScatterAvgData1.Rows(ScatterRow)("MR_Avg2")), tmpRound4To5)))
+                        roundStatus = PublicFunction.getRoundStatus(ScatterData1.Rows.Cast(Of DataRow)().First(Function(r) r("XAis").Equals(ScatterAvgData1.Rows(ScatterRow)("XAis")))("MR_MProjCode").ToString)
+                        ScatterPic.AddAVGPoint(PublicFunction.Round4To5(PublicFunction.chFormValue_BP(Convert.ToSingle(ScatterAvgData1.Rows(ScatterRow)("MR_Avg")), roundStatus)), _
+                                               PublicFunction.Round4To5(PublicFunction.chFormValue_BP(Convert.ToSingle(ScatterAvgData1.Rows(ScatterRow)("MR_Avg2")), roundStatus)))
                     Next
 
             End Select
@@ -289,10 +286,10 @@ Public Class BPPrintReport
 
             ' The PNG or other bytes returned here become the report's image row. Setting
             ' ScatterPic to Nothing only drops this reference.
-            Dim OutB() As Byte = ScatterPic.saveGraph()
+            Dim chartImage() As Byte = ScatterPic.saveGraph()
             ScatterPic = Nothing
 
-            Return OutB
+            Return chartImage
 
         Catch ex As Exception
             ' Any failure while building the chart is shown to the user and turns into a Nothing
@@ -314,14 +311,14 @@ Public Class BPPrintReport
         Cursor = Cursors.WaitCursor
 
         Dim ds As New DataSet
-        'Add Resport Imges Table
+        'Add Report Images Table
         ds.Tables.Add("Images")
         ds.Tables(0).Columns.Add("img", Type.GetType("System.Byte[]"))
-        Dim dr1 As DataRow = ds.Tables(0).NewRow
+        Dim imageRow As DataRow = ds.Tables(0).NewRow
         ' If getChart fails it returns Nothing, and that value is stored in the image row as it
         ' is.
-        dr1.Item(0) = getChart()
-        ds.Tables(0).Rows.Add(dr1)
+        imageRow.Item(0) = getChart()
+        ds.Tables(0).Rows.Add(imageRow)
 
         ds.Tables.Add("DataResult")
         ' Column order must match the columns returned by getBPReportData. The copy loop below
@@ -338,298 +335,298 @@ Public Class BPPrintReport
         '-----------Get Data ---------'
         Dim data As New GetData(UserID)
 
-        Dim TIType1 As Boolean
+        Dim ifAllDate As Boolean
         If BpDataCondition1.RadioButton1.Checked = True Then
             If (Convert.ToInt32(BpDataCondition1.ComboBox1.SelectedValue)) = 5 Then
-                TIType1 = True
+                ifAllDate = True
             Else
-                TIType1 = False
+                ifAllDate = False
             End If
         Else
-            TIType1 = False
+            ifAllDate = False
         End If
 
         '----------Option 所選的日期--------------------
-        Dim BGFrom As DateTime = BpDataCondition1.DTP_BGFrom.Value.Date
-        Dim BGTo As DateTime = BpDataCondition1.DTP_BGTo.Value.Date
+        Dim dateFrom As DateTime = BpDataCondition1.DTP_BGFrom.Value.Date
+        Dim dateTo As DateTime = BpDataCondition1.DTP_BGTo.Value.Date
 
         '----------Weekday，開始與結束時間-------------
-        Dim wType1 As Boolean
+        Dim ifAllTime As Boolean
         If BpDataCondition1.RadioButton3.Checked = True Then
             If (Convert.ToInt32(BpDataCondition1.ComboBox2.SelectedValue)) = 0 Then
-                wType1 = True
+                ifAllTime = True
             Else
-                wType1 = False
+                ifAllTime = False
             End If
         Else
-            wType1 = False
+            ifAllTime = False
         End If
-        Dim BGTimeFrom As DateTime = BpDataCondition1.DateTimePicker1.Value
-        Dim BGTimeTo As DateTime = BpDataCondition1.DateTimePicker2.Value
+        Dim timeFrom As DateTime = BpDataCondition1.DateTimePicker1.Value
+        Dim timeTo As DateTime = BpDataCondition1.DateTimePicker2.Value
         '-----------Get Data End  ---------'
 
         '-----------Fill in Data Table ---------'
-        Dim PrintData As DataTable = data.getBPReportData(BGFrom, BGTo, BGTimeFrom, BGTimeTo, TIType1, wType1)
-        Dim DataRow As Integer
-        For DataRow = 0 To PrintData.Rows.Count - 1
-            Dim dr2 As DataRow = ds.Tables(1).NewRow
+        Dim PrintData As DataTable = data.getBPReportData(dateFrom, dateTo, timeFrom, timeTo, ifAllDate, ifAllTime)
+        Dim rowIndex As Integer
+        For rowIndex = 0 To PrintData.Rows.Count - 1
+            Dim resultRow As DataRow = ds.Tables(1).NewRow
             Dim col As Integer
             ' Copies by index, not by name, so a reordered query result lands in the wrong
             ' columns.
             For col = 0 To PrintData.Columns.Count - 1
-                dr2.Item(col) = PrintData.Rows(DataRow).Item(col)
+                resultRow.Item(col) = PrintData.Rows(rowIndex).Item(col)
             Next
             ' Sys and Dia are converted with the rounding flag taken from MR_MProjCode at index 6.
             ' That column is copied unchanged, so it is still readable here.
-            dr2.Item(2) = PublicFunction.chFormValue_BP(Convert.ToSingle(dr2.Item(2)), PublicFunction.getRoundStatus(dr2.Item(6).ToString))
-            dr2.Item(3) = PublicFunction.chFormValue_BP(Convert.ToSingle(dr2.Item(3)), PublicFunction.getRoundStatus(dr2.Item(6).ToString))
+            resultRow.Item(2) = PublicFunction.chFormValue_BP(Convert.ToSingle(resultRow.Item(2)), PublicFunction.getRoundStatus(resultRow.Item(6).ToString))
+            resultRow.Item(3) = PublicFunction.chFormValue_BP(Convert.ToSingle(resultRow.Item(3)), PublicFunction.getRoundStatus(resultRow.Item(6).ToString))
             ' Date and time are formatted last. The target columns are String, so the formatted
             ' text fits.
-            dr2.Item(0) = PublicFunction.transOSDate(dr2.Item(0))
-            dr2.Item(1) = PublicFunction.transOSTime(dr2.Item(1))
-            ds.Tables(1).Rows.Add(dr2)
+            resultRow.Item(0) = PublicFunction.transOSDate(resultRow.Item(0))
+            resultRow.Item(1) = PublicFunction.transOSTime(resultRow.Item(1))
+            ds.Tables(1).Rows.Add(resultRow)
         Next
 
         '-----------Fill END in Data Table ---------'
 
         '-----------Display Report ---------'
-        Dim TestReport As New Teldalor.Report.BPReport()
-        TestReport.SetDataSource(ds)
+        Dim BpChartReport As New Teldalor.Report.BPReport()
+        BpChartReport.SetDataSource(ds)
         ' The report title is the same text used as the chart title.
-        TestReport.SetParameterValue("ReportTitle", ComboBox1.Text)
+        BpChartReport.SetParameterValue("ReportTitle", ComboBox1.Text)
 
         'Fill Info Table
-        TestReport.SetParameterValue("UserName", PublicFunction.getUserData(UserID, PublicFunction.UserDataType.Name))
-        TestReport.SetParameterValue("Birthday", PublicFunction.transOSDate(PublicFunction.getUserData(UserID, PublicFunction.UserDataType.Birthdat)))
-        TestReport.SetParameterValue("Sex", PublicFunction.getUserData(UserID, PublicFunction.UserDataType.Sex))
+        BpChartReport.SetParameterValue("UserName", PublicFunction.getUserData(UserID, PublicFunction.UserDataType.Name))
+        BpChartReport.SetParameterValue("Birthday", PublicFunction.transOSDate(PublicFunction.getUserData(UserID, PublicFunction.UserDataType.Birthdat)))
+        BpChartReport.SetParameterValue("Sex", PublicFunction.getUserData(UserID, PublicFunction.UserDataType.Sex))
 
         ' Height is filled only for height unit settings 1 and 2. Setting 2 joins two values with
         ' the feet and inch strings. Any other value leaves Height unset.
         If My.Settings.SHeightUnit = 1 Then
-            TestReport.SetParameterValue("Height", PublicFunction.Round4To5(Convert.ToSingle(PublicFunction.getUserData(UserID, PublicFunction.UserDataType.Height))).ToString + " " + PublicFunction.getGroupContext("en", "HeightUnit", My.Settings.SHeightUnit))
+            BpChartReport.SetParameterValue("Height", PublicFunction.Round4To5(Convert.ToSingle(PublicFunction.getUserData(UserID, PublicFunction.UserDataType.Height))).ToString + " " + PublicFunction.getGroupContext("en", "HeightUnit", My.Settings.SHeightUnit))
         ElseIf My.Settings.SHeightUnit = 2 Then
-            TestReport.SetParameterValue("Height", PublicFunction.Round4To5(Convert.ToSingle(PublicFunction.getUserData(UserID, PublicFunction.UserDataType.Height1))).ToString + MainForm.rm.GetString("UserProfile_feet") + PublicFunction.Round4To5(Convert.ToSingle(PublicFunction.getUserData(UserID, PublicFunction.UserDataType.Height2))).ToString + MainForm.rm.GetString("UserProfile_inch"))
+            BpChartReport.SetParameterValue("Height", PublicFunction.Round4To5(Convert.ToSingle(PublicFunction.getUserData(UserID, PublicFunction.UserDataType.Height1))).ToString + MainForm.rm.GetString("UserProfile_feet") + PublicFunction.Round4To5(Convert.ToSingle(PublicFunction.getUserData(UserID, PublicFunction.UserDataType.Height2))).ToString + MainForm.rm.GetString("UserProfile_inch"))
         End If
-        TestReport.SetParameterValue("Weight", PublicFunction.Round4To5(PublicFunction.chFormValue_Weight(Convert.ToSingle(PublicFunction.getUserData(UserID, PublicFunction.UserDataType.Weight)))).ToString + " " + PublicFunction.getGroupContext(Lang, "WeightUnit", My.Settings.SWeightUnit))
+        BpChartReport.SetParameterValue("Weight", PublicFunction.Round4To5(PublicFunction.chFormValue_Weight(Convert.ToSingle(PublicFunction.getUserData(UserID, PublicFunction.UserDataType.Weight)))).ToString + " " + PublicFunction.getGroupContext(Lang, "WeightUnit", My.Settings.SWeightUnit))
         ' With setting 1, targets go through chFormValue_BP. Otherwise the float targets are
         ' passed as they are.
         If My.Settings.SBPUnit = 1 Then
-            TestReport.SetParameterValue("Sys_LTraget", PublicFunction.chFormValue_BP(PublicFunction.getUserTarget(UserID, PublicFunction.TargetType.UpperSysTarget)).ToString)
-            TestReport.SetParameterValue("Sys_UTraget", PublicFunction.chFormValue_BP(PublicFunction.getUserTarget(UserID, PublicFunction.TargetType.LowerSysTarget)).ToString)
-            TestReport.SetParameterValue("Dia_LTraget", PublicFunction.chFormValue_BP(PublicFunction.getUserTarget(UserID, PublicFunction.TargetType.UpperDiaTarget)).ToString)
-            TestReport.SetParameterValue("Dia_UTraget", PublicFunction.chFormValue_BP(PublicFunction.getUserTarget(UserID, PublicFunction.TargetType.LowerDiaTarget)).ToString)
+            BpChartReport.SetParameterValue("Sys_LTraget", PublicFunction.chFormValue_BP(PublicFunction.getUserTarget(UserID, PublicFunction.TargetType.UpperSysTarget)).ToString)
+            BpChartReport.SetParameterValue("Sys_UTraget", PublicFunction.chFormValue_BP(PublicFunction.getUserTarget(UserID, PublicFunction.TargetType.LowerSysTarget)).ToString)
+            BpChartReport.SetParameterValue("Dia_LTraget", PublicFunction.chFormValue_BP(PublicFunction.getUserTarget(UserID, PublicFunction.TargetType.UpperDiaTarget)).ToString)
+            BpChartReport.SetParameterValue("Dia_UTraget", PublicFunction.chFormValue_BP(PublicFunction.getUserTarget(UserID, PublicFunction.TargetType.LowerDiaTarget)).ToString)
         Else
-            TestReport.SetParameterValue("Sys_LTraget", PublicFunction.getUserTargetFloat(UserID, PublicFunction.TargetType.UpperSysTarget).ToString)
-            TestReport.SetParameterValue("Sys_UTraget", PublicFunction.getUserTargetFloat(UserID, PublicFunction.TargetType.LowerSysTarget).ToString)
-            TestReport.SetParameterValue("Dia_LTraget", PublicFunction.getUserTargetFloat(UserID, PublicFunction.TargetType.UpperDiaTarget).ToString)
-            TestReport.SetParameterValue("Dia_UTraget", PublicFunction.getUserTargetFloat(UserID, PublicFunction.TargetType.LowerDiaTarget).ToString)
+            BpChartReport.SetParameterValue("Sys_LTraget", PublicFunction.getUserTargetFloat(UserID, PublicFunction.TargetType.UpperSysTarget).ToString)
+            BpChartReport.SetParameterValue("Sys_UTraget", PublicFunction.getUserTargetFloat(UserID, PublicFunction.TargetType.LowerSysTarget).ToString)
+            BpChartReport.SetParameterValue("Dia_LTraget", PublicFunction.getUserTargetFloat(UserID, PublicFunction.TargetType.UpperDiaTarget).ToString)
+            BpChartReport.SetParameterValue("Dia_UTraget", PublicFunction.getUserTargetFloat(UserID, PublicFunction.TargetType.LowerDiaTarget).ToString)
         End If
 
-        TestReport.SetParameterValue("BP_Unit", PublicFunction.getGroupContext("en", "BPUnit", My.Settings.SBPUnit))
+        BpChartReport.SetParameterValue("BP_Unit", PublicFunction.getGroupContext("en", "BPUnit", My.Settings.SBPUnit))
         ' The raw setting value is passed alongside the unit name so the report can branch on it.
-        TestReport.SetParameterValue("BP_UnitType", My.Settings.SBPUnit)
+        BpChartReport.SetParameterValue("BP_UnitType", My.Settings.SBPUnit)
 
 
 
 
-        ' Fill BG Resault Table
+        ' Fill the statistics
         If My.Settings.SBPUnit = 1 Then
             ' Limits for the systolic calls, converted the same way as the displayed target
             ' parameters in this branch.
-            Dim tmpTa1 As Double = CDec(PublicFunction.chFormValue_BP(PublicFunction.getUserTarget(UserID, PublicFunction.TargetType.UpperSysTarget)))
-            Dim tmpTa2 As Double = CDec(PublicFunction.chFormValue_BP(PublicFunction.getUserTarget(UserID, PublicFunction.TargetType.LowerSysTarget)))
+            Dim upperTarget As Double = CDec(PublicFunction.chFormValue_BP(PublicFunction.getUserTarget(UserID, PublicFunction.TargetType.UpperSysTarget)))
+            Dim lowerTarget As Double = CDec(PublicFunction.chFormValue_BP(PublicFunction.getUserTarget(UserID, PublicFunction.TargetType.LowerSysTarget)))
             Dim NN As String, NAVG As String, NMax As String, NMin As String, NSD As String
 
             '-----------Range Start
 
-            data.getBPReportData(BGFrom, BGTo, BGTimeFrom, BGTimeTo, TIType1, wType1, 0, 0, 1, NN, NAVG, NMax, NMin, NSD)
+            data.getBPReportData(dateFrom, dateTo, timeFrom, timeTo, ifAllDate, ifAllTime, 0, 0, 1, NN, NAVG, NMax, NMin, NSD)
             ' Single.Parse with the invariant culture expects a '.' decimal point. An empty string
             ' or Nothing in any output makes it throw, and this handler has no Try.
-            TestReport.SetParameterValue("S_N1", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("S_AVG1", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("S_Max1", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("S_Min1", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("S_SD1", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("S_N1", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("S_AVG1", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("S_Max1", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("S_Min1", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("S_SD1", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
 
-            data.getBPReportData(BGFrom, BGTo, BGTimeFrom, BGTimeTo, TIType1, wType1, tmpTa1, 0, 1, NN, NAVG, NMax, NMin, NSD)
-            TestReport.SetParameterValue("S_N2", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("S_AVG2", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("S_Max2", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("S_Min2", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("S_SD2", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            data.getBPReportData(dateFrom, dateTo, timeFrom, timeTo, ifAllDate, ifAllTime, upperTarget, 0, 1, NN, NAVG, NMax, NMin, NSD)
+            BpChartReport.SetParameterValue("S_N2", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("S_AVG2", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("S_Max2", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("S_Min2", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("S_SD2", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
 
-            data.getBPReportData(BGFrom, BGTo, BGTimeFrom, BGTimeTo, TIType1, wType1, tmpTa1, tmpTa2, 1, NN, NAVG, NMax, NMin, NSD)
-            TestReport.SetParameterValue("S_N3", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("S_AVG3", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("S_Max3", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("S_Min3", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("S_SD3", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            data.getBPReportData(dateFrom, dateTo, timeFrom, timeTo, ifAllDate, ifAllTime, upperTarget, lowerTarget, 1, NN, NAVG, NMax, NMin, NSD)
+            BpChartReport.SetParameterValue("S_N3", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("S_AVG3", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("S_Max3", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("S_Min3", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("S_SD3", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
 
-            data.getBPReportData(BGFrom, BGTo, BGTimeFrom, BGTimeTo, TIType1, wType1, 0, tmpTa2, 1, NN, NAVG, NMax, NMin, NSD)
-            TestReport.SetParameterValue("S_N4", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("S_AVG4", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("S_Max4", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("S_Min4", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("S_SD4", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            data.getBPReportData(dateFrom, dateTo, timeFrom, timeTo, ifAllDate, ifAllTime, 0, lowerTarget, 1, NN, NAVG, NMax, NMin, NSD)
+            BpChartReport.SetParameterValue("S_N4", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("S_AVG4", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("S_Max4", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("S_Min4", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("S_SD4", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
 
             ' The limits are reloaded with the diastolic targets before the series 2 calls. The
             ' series 1 results were already copied into the report, so overwriting is fine.
-            tmpTa1 = PublicFunction.chFormValue_BP(PublicFunction.getUserTarget(UserID, PublicFunction.TargetType.UpperDiaTarget))
-            tmpTa2 = PublicFunction.chFormValue_BP(PublicFunction.getUserTarget(UserID, PublicFunction.TargetType.LowerDiaTarget))
+            upperTarget = PublicFunction.chFormValue_BP(PublicFunction.getUserTarget(UserID, PublicFunction.TargetType.UpperDiaTarget))
+            lowerTarget = PublicFunction.chFormValue_BP(PublicFunction.getUserTarget(UserID, PublicFunction.TargetType.LowerDiaTarget))
 
-            data.getBPReportData(BGFrom, BGTo, BGTimeFrom, BGTimeTo, TIType1, wType1, 0, 0, 2, NN, NAVG, NMax, NMin, NSD)
-            TestReport.SetParameterValue("D_N1", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("D_AVG1", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("D_Max1", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("D_Min1", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("D_SD1", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            data.getBPReportData(dateFrom, dateTo, timeFrom, timeTo, ifAllDate, ifAllTime, 0, 0, 2, NN, NAVG, NMax, NMin, NSD)
+            BpChartReport.SetParameterValue("D_N1", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("D_AVG1", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("D_Max1", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("D_Min1", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("D_SD1", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
 
-            data.getBPReportData(BGFrom, BGTo, BGTimeFrom, BGTimeTo, TIType1, wType1, tmpTa1, 0, 2, NN, NAVG, NMax, NMin, NSD)
-            TestReport.SetParameterValue("D_N2", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("D_AVG2", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("D_Max2", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("D_Min2", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("D_SD2", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            data.getBPReportData(dateFrom, dateTo, timeFrom, timeTo, ifAllDate, ifAllTime, upperTarget, 0, 2, NN, NAVG, NMax, NMin, NSD)
+            BpChartReport.SetParameterValue("D_N2", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("D_AVG2", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("D_Max2", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("D_Min2", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("D_SD2", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
 
-            data.getBPReportData(BGFrom, BGTo, BGTimeFrom, BGTimeTo, TIType1, wType1, tmpTa1, tmpTa2, 2, NN, NAVG, NMax, NMin, NSD)
-            TestReport.SetParameterValue("D_N3", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("D_AVG3", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("D_Max3", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("D_Min3", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("D_SD3", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            data.getBPReportData(dateFrom, dateTo, timeFrom, timeTo, ifAllDate, ifAllTime, upperTarget, lowerTarget, 2, NN, NAVG, NMax, NMin, NSD)
+            BpChartReport.SetParameterValue("D_N3", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("D_AVG3", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("D_Max3", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("D_Min3", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("D_SD3", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
 
-            data.getBPReportData(BGFrom, BGTo, BGTimeFrom, BGTimeTo, TIType1, wType1, 0, tmpTa2, 2, NN, NAVG, NMax, NMin, NSD)
-            TestReport.SetParameterValue("D_N4", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("D_AVG4", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("D_Max4", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("D_Min4", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("D_SD4", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            data.getBPReportData(dateFrom, dateTo, timeFrom, timeTo, ifAllDate, ifAllTime, 0, lowerTarget, 2, NN, NAVG, NMax, NMin, NSD)
+            BpChartReport.SetParameterValue("D_N4", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("D_AVG4", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("D_Max4", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("D_Min4", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("D_SD4", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
 
             ' Series 3 is queried only once, with both limits 0, and fills the single set of H_
             ' parameters.
-            data.getBPReportData(BGFrom, BGTo, BGTimeFrom, BGTimeTo, TIType1, wType1, 0, 0, 3, NN, NAVG, NMax, NMin, NSD)
-            TestReport.SetParameterValue("H_N", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("H_AVG", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("H_Max", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("H_Min", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("H_SD", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            data.getBPReportData(dateFrom, dateTo, timeFrom, timeTo, ifAllDate, ifAllTime, 0, 0, 3, NN, NAVG, NMax, NMin, NSD)
+            BpChartReport.SetParameterValue("H_N", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("H_AVG", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("H_Max", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("H_Min", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("H_SD", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
         Else
             ' Any BP unit setting other than 1 takes this branch and uses the float targets
             ' without chFormValue_BP.
-            Dim tmpTa1 As Double = CDec(PublicFunction.getUserTargetFloat(UserID, PublicFunction.TargetType.UpperSysTarget))
-            Dim tmpTa2 As Double = CDec(PublicFunction.getUserTargetFloat(UserID, PublicFunction.TargetType.LowerSysTarget))
+            Dim upperTarget As Double = CDec(PublicFunction.getUserTargetFloat(UserID, PublicFunction.TargetType.UpperSysTarget))
+            Dim lowerTarget As Double = CDec(PublicFunction.getUserTargetFloat(UserID, PublicFunction.TargetType.LowerSysTarget))
             Dim NN As String, NAVG As String, NMax As String, NMin As String, NSD As String
 
             '-----------Range Start
 
-            data.getBPReportData(BGFrom, BGTo, BGTimeFrom, BGTimeTo, TIType1, wType1, 0, 0, 1, NN, NAVG, NMax, NMin, NSD)
-            TestReport.SetParameterValue("S_N1", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("S_AVG1", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("S_Max1", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("S_Min1", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("S_SD1", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            data.getBPReportData(dateFrom, dateTo, timeFrom, timeTo, ifAllDate, ifAllTime, 0, 0, 1, NN, NAVG, NMax, NMin, NSD)
+            BpChartReport.SetParameterValue("S_N1", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("S_AVG1", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("S_Max1", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("S_Min1", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("S_SD1", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
 
-            data.getBPReportData(BGFrom, BGTo, BGTimeFrom, BGTimeTo, TIType1, wType1, tmpTa1, 0, 1, NN, NAVG, NMax, NMin, NSD)
-            TestReport.SetParameterValue("S_N2", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("S_AVG2", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("S_Max2", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("S_Min2", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("S_SD2", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            data.getBPReportData(dateFrom, dateTo, timeFrom, timeTo, ifAllDate, ifAllTime, upperTarget, 0, 1, NN, NAVG, NMax, NMin, NSD)
+            BpChartReport.SetParameterValue("S_N2", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("S_AVG2", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("S_Max2", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("S_Min2", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("S_SD2", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
 
-            data.getBPReportData(BGFrom, BGTo, BGTimeFrom, BGTimeTo, TIType1, wType1, tmpTa1, tmpTa2, 1, NN, NAVG, NMax, NMin, NSD)
-            TestReport.SetParameterValue("S_N3", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("S_AVG3", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("S_Max3", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("S_Min3", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("S_SD3", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            data.getBPReportData(dateFrom, dateTo, timeFrom, timeTo, ifAllDate, ifAllTime, upperTarget, lowerTarget, 1, NN, NAVG, NMax, NMin, NSD)
+            BpChartReport.SetParameterValue("S_N3", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("S_AVG3", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("S_Max3", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("S_Min3", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("S_SD3", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
 
-            data.getBPReportData(BGFrom, BGTo, BGTimeFrom, BGTimeTo, TIType1, wType1, 0, tmpTa2, 1, NN, NAVG, NMax, NMin, NSD)
-            TestReport.SetParameterValue("S_N4", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("S_AVG4", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("S_Max4", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("S_Min4", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("S_SD4", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            data.getBPReportData(dateFrom, dateTo, timeFrom, timeTo, ifAllDate, ifAllTime, 0, lowerTarget, 1, NN, NAVG, NMax, NMin, NSD)
+            BpChartReport.SetParameterValue("S_N4", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("S_AVG4", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("S_Max4", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("S_Min4", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("S_SD4", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
 
             '-----------Range END
 
-            tmpTa1 = CDec(PublicFunction.getUserTargetFloat(UserID, PublicFunction.TargetType.UpperDiaTarget))
-            tmpTa2 = CDec(PublicFunction.getUserTargetFloat(UserID, PublicFunction.TargetType.LowerDiaTarget))
+            upperTarget = CDec(PublicFunction.getUserTargetFloat(UserID, PublicFunction.TargetType.UpperDiaTarget))
+            lowerTarget = CDec(PublicFunction.getUserTargetFloat(UserID, PublicFunction.TargetType.LowerDiaTarget))
 
-            data.getBPReportData(BGFrom, BGTo, BGTimeFrom, BGTimeTo, TIType1, wType1, 0, 0, 2, NN, NAVG, NMax, NMin, NSD)
-            TestReport.SetParameterValue("D_N1", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("D_AVG1", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("D_Max1", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("D_Min1", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("D_SD1", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            data.getBPReportData(dateFrom, dateTo, timeFrom, timeTo, ifAllDate, ifAllTime, 0, 0, 2, NN, NAVG, NMax, NMin, NSD)
+            BpChartReport.SetParameterValue("D_N1", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("D_AVG1", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("D_Max1", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("D_Min1", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("D_SD1", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
 
-            data.getBPReportData(BGFrom, BGTo, BGTimeFrom, BGTimeTo, TIType1, wType1, tmpTa1, 0, 2, NN, NAVG, NMax, NMin, NSD)
-            TestReport.SetParameterValue("D_N2", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("D_AVG2", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("D_Max2", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("D_Min2", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("D_SD2", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            data.getBPReportData(dateFrom, dateTo, timeFrom, timeTo, ifAllDate, ifAllTime, upperTarget, 0, 2, NN, NAVG, NMax, NMin, NSD)
+            BpChartReport.SetParameterValue("D_N2", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("D_AVG2", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("D_Max2", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("D_Min2", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("D_SD2", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
 
-            data.getBPReportData(BGFrom, BGTo, BGTimeFrom, BGTimeTo, TIType1, wType1, tmpTa1, tmpTa2, 2, NN, NAVG, NMax, NMin, NSD)
-            TestReport.SetParameterValue("D_N3", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("D_AVG3", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("D_Max3", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("D_Min3", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("D_SD3", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            data.getBPReportData(dateFrom, dateTo, timeFrom, timeTo, ifAllDate, ifAllTime, upperTarget, lowerTarget, 2, NN, NAVG, NMax, NMin, NSD)
+            BpChartReport.SetParameterValue("D_N3", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("D_AVG3", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("D_Max3", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("D_Min3", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("D_SD3", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
 
-            data.getBPReportData(BGFrom, BGTo, BGTimeFrom, BGTimeTo, TIType1, wType1, 0, tmpTa2, 2, NN, NAVG, NMax, NMin, NSD)
-            TestReport.SetParameterValue("D_N4", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("D_AVG4", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("D_Max4", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("D_Min4", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("D_SD4", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            data.getBPReportData(dateFrom, dateTo, timeFrom, timeTo, ifAllDate, ifAllTime, 0, lowerTarget, 2, NN, NAVG, NMax, NMin, NSD)
+            BpChartReport.SetParameterValue("D_N4", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("D_AVG4", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("D_Max4", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("D_Min4", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("D_SD4", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
 
-            data.getBPReportData(BGFrom, BGTo, BGTimeFrom, BGTimeTo, TIType1, wType1, 0, 0, 3, NN, NAVG, NMax, NMin, NSD)
-            TestReport.SetParameterValue("H_N", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("H_AVG", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("H_Max", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("H_Min", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
-            TestReport.SetParameterValue("H_SD", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            data.getBPReportData(dateFrom, dateTo, timeFrom, timeTo, ifAllDate, ifAllTime, 0, 0, 3, NN, NAVG, NMax, NMin, NSD)
+            BpChartReport.SetParameterValue("H_N", Single.Parse(NN, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("H_AVG", Single.Parse(NAVG, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("H_Max", Single.Parse(NMax, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("H_Min", Single.Parse(NMin, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
+            BpChartReport.SetParameterValue("H_SD", Single.Parse(NSD, System.Globalization.CultureInfo.InvariantCulture.NumberFormat))
 
         End If
 
-        TestReport.SetParameterValue("TName", MainForm.rm.GetString("UserProfile_Name"))
-        TestReport.SetParameterValue("TBirthday", MainForm.rm.GetString("UserProfile_Birthday"))
-        TestReport.SetParameterValue("TSex", MainForm.rm.GetString("UserProfile_Sex"))
-        TestReport.SetParameterValue("THeight", MainForm.rm.GetString("UserProfile_Height"))
-        TestReport.SetParameterValue("TWeight", MainForm.rm.GetString("UserProfile_Weight"))
-        TestReport.SetParameterValue("TSysTarget", MainForm.rm.GetString("UserProfile_BP_Sys_Target"))
-        TestReport.SetParameterValue("TDiaTarget", MainForm.rm.GetString("UserProfile_BP_Dia_Target"))
+        BpChartReport.SetParameterValue("TName", MainForm.rm.GetString("UserProfile_Name"))
+        BpChartReport.SetParameterValue("TBirthday", MainForm.rm.GetString("UserProfile_Birthday"))
+        BpChartReport.SetParameterValue("TSex", MainForm.rm.GetString("UserProfile_Sex"))
+        BpChartReport.SetParameterValue("THeight", MainForm.rm.GetString("UserProfile_Height"))
+        BpChartReport.SetParameterValue("TWeight", MainForm.rm.GetString("UserProfile_Weight"))
+        BpChartReport.SetParameterValue("TSysTarget", MainForm.rm.GetString("UserProfile_BP_Sys_Target"))
+        BpChartReport.SetParameterValue("TDiaTarget", MainForm.rm.GetString("UserProfile_BP_Dia_Target"))
 
 
-        TestReport.SetParameterValue("TRange", MainForm.rm.GetString("RRange"))
-        TestReport.SetParameterValue("TNumber", MainForm.rm.GetString("RNumber"))
-        TestReport.SetParameterValue("TPercent", MainForm.rm.GetString("RPercent"))
-        TestReport.SetParameterValue("TMax", MainForm.rm.GetString("RMax"))
-        TestReport.SetParameterValue("TMin", MainForm.rm.GetString("RMin"))
-        TestReport.SetParameterValue("TAverage", MainForm.rm.GetString("RAVG"))
-        TestReport.SetParameterValue("TSD", MainForm.rm.GetString("RSD"))
+        BpChartReport.SetParameterValue("TRange", MainForm.rm.GetString("RRange"))
+        BpChartReport.SetParameterValue("TNumber", MainForm.rm.GetString("RNumber"))
+        BpChartReport.SetParameterValue("TPercent", MainForm.rm.GetString("RPercent"))
+        BpChartReport.SetParameterValue("TMax", MainForm.rm.GetString("RMax"))
+        BpChartReport.SetParameterValue("TMin", MainForm.rm.GetString("RMin"))
+        BpChartReport.SetParameterValue("TAverage", MainForm.rm.GetString("RAVG"))
+        BpChartReport.SetParameterValue("TSD", MainForm.rm.GetString("RSD"))
 
-        TestReport.SetParameterValue("TAll", MainForm.rm.GetString("RAll"))
-        TestReport.SetParameterValue("TAbove", MainForm.rm.GetString("RAbove"))
-        TestReport.SetParameterValue("TWithin", MainForm.rm.GetString("RWithin"))
-        TestReport.SetParameterValue("TBelow", MainForm.rm.GetString("RBelow"))
+        BpChartReport.SetParameterValue("TAll", MainForm.rm.GetString("RAll"))
+        BpChartReport.SetParameterValue("TAbove", MainForm.rm.GetString("RAbove"))
+        BpChartReport.SetParameterValue("TWithin", MainForm.rm.GetString("RWithin"))
+        BpChartReport.SetParameterValue("TBelow", MainForm.rm.GetString("RBelow"))
 
-        TestReport.SetParameterValue("TDate", MainForm.rm.GetString("BGDataList_DataGridView_Date"))
-        TestReport.SetParameterValue("TTime", MainForm.rm.GetString("BGDataList_DataGridView_Time"))
-        TestReport.SetParameterValue("TSys", MainForm.rm.GetString("DataGridView_Sys"))
-        TestReport.SetParameterValue("TDia", MainForm.rm.GetString("DataGridView_Dia"))
-        TestReport.SetParameterValue("TPulse", MainForm.rm.GetString("DataGridView_Pulse"))
-        TestReport.SetParameterValue("TNote", MainForm.rm.GetString("Note"))
+        BpChartReport.SetParameterValue("TDate", MainForm.rm.GetString("BGDataList_DataGridView_Date"))
+        BpChartReport.SetParameterValue("TTime", MainForm.rm.GetString("BGDataList_DataGridView_Time"))
+        BpChartReport.SetParameterValue("TSys", MainForm.rm.GetString("DataGridView_Sys"))
+        BpChartReport.SetParameterValue("TDia", MainForm.rm.GetString("DataGridView_Dia"))
+        BpChartReport.SetParameterValue("TPulse", MainForm.rm.GetString("DataGridView_Pulse"))
+        BpChartReport.SetParameterValue("TNote", MainForm.rm.GetString("Note"))
         ' The print date and time are taken when the report is built, not when it is printed.
-        TestReport.SetParameterValue("NowDate", PublicFunction.transOSDate(DateTime.Now))
-        TestReport.SetParameterValue("NowTime", PublicFunction.transOSTime(DateTime.Now))
+        BpChartReport.SetParameterValue("NowDate", PublicFunction.transOSDate(DateTime.Now))
+        BpChartReport.SetParameterValue("NowTime", PublicFunction.transOSTime(DateTime.Now))
         Cursor = Cursors.Default
         ' ShowDialog blocks until the viewer closes, so focus moves back to the button only after
         ' that.
-        Dim ViewReport As New ReportViewForm(TestReport)
+        Dim ViewReport As New ReportViewForm(BpChartReport)
         ViewReport.ShowDialog()
         ViewReport.Dispose()
-        TestReport.Dispose()
+        BpChartReport.Dispose()
 
         PB_OK.Focus()
     End Sub
