@@ -37,7 +37,7 @@ Public Class BGPrintReport
 
     Public Function getChart() As Byte()
         Try
-            Dim scale As Boolean = True
+            Dim roundStatus As Boolean = True
             Dim rangeF As Boolean = False
             ' The range flag is true only when the condition value is 5 and RadioButton1 is
             ' checked. PB_OK_Click repeats this test, and both must agree so the chart and the
@@ -101,17 +101,16 @@ Public Class BGPrintReport
                             ' rebuilt from the previous row's code plus s, so it matches the text
                             ' the data rows use for the same slot.
                             For s As Integer = 1 To PublicFunction.getGroupCde(Lang, "slot", DT.Rows(i).Item("XAis").ToString) - PublicFunction.getGroupCde(Lang, "slot", DT.Rows(i - 1).Item("XAis").ToString) - 1
-                                Dim temp As String = ""
-                                Dim temp1 As String = PublicFunction.getGroupContext(Lang, "slot", PublicFunction.getGroupCde(Lang, "slot", DT.Rows(i - 1).Item("XAis").ToString) + s)
-                                Scatterchart.AddPoint(temp1, temp, 0.0F)
+                                Dim xName As String = PublicFunction.getGroupContext(Lang, "slot", PublicFunction.getGroupCde(Lang, "slot", DT.Rows(i - 1).Item("XAis").ToString) + s)
+                                Scatterchart.AddPoint(xName, "", 0.0F)
                             Next
                         End If
 
                         Dim DateStr As String = PublicFunction.transOSDate(DT.Rows(i).Item("MR_Date")) + " " + PublicFunction.transOSTime(DT.Rows(i).Item("MR_Time"))
                         ' The rounding mode is re-read for every row from that row's project code,
                         ' so readings from different meters can be formatted differently.
-                        scale = PublicFunction.getRoundStatus(DT.Rows(i).Item("MR_MProjCode").ToString)
-                        Scatterchart.AddPoint(DT.Rows(i).Item("XAis").ToString, DateStr, PublicFunction.chFormValue_BG(Convert.ToSingle(DT.Rows(i).Item("MR_Value1")), scale))
+                        roundStatus = PublicFunction.getRoundStatus(DT.Rows(i).Item("MR_MProjCode").ToString)
+                        Scatterchart.AddPoint(DT.Rows(i).Item("XAis").ToString, DateStr, PublicFunction.chFormValue_BG(Convert.ToSingle(DT.Rows(i).Item("MR_Value1")), roundStatus))
                     Next
 
                     AVGDT = data.getBGChartScatterAVGData1(GetData.ChartGroup.MSlot, bDate, eDate, Lang, Convert.ToInt16(slot), rangeF)
@@ -138,15 +137,14 @@ Public Class BGPrintReport
                         '補缺的資料
                         If i > 0 AndAlso PublicFunction.getGroupCde(Lang, "WeekDayName", DT.Rows(i).Item("XAis").ToString) - PublicFunction.getGroupCde(Lang, "WeekDayName", DT.Rows(i - 1).Item("XAis").ToString) > 1 Then
                             For s As Integer = 1 To PublicFunction.getGroupCde(Lang, "WeekDayName", DT.Rows(i).Item("XAis").ToString) - PublicFunction.getGroupCde(Lang, "WeekDayName", DT.Rows(i - 1).Item("XAis").ToString) - 1
-                                Dim temp As String = ""
-                                Dim temp1 As String = PublicFunction.getGroupContext(Lang, "WeekDayName", PublicFunction.getGroupCde(Lang, "WeekDayName", DT.Rows(i - 1).Item("XAis").ToString) + s)
-                                Scatterchart.AddPoint(temp1, temp, 0.0F)
+                                Dim xName As String = PublicFunction.getGroupContext(Lang, "WeekDayName", PublicFunction.getGroupCde(Lang, "WeekDayName", DT.Rows(i - 1).Item("XAis").ToString) + s)
+                                Scatterchart.AddPoint(xName, "", 0.0F)
                             Next
                         End If
 
                         Dim DateStr As String = PublicFunction.transOSDate(DT.Rows(i).Item("MR_Date")) + " " + PublicFunction.transOSTime(DT.Rows(i).Item("MR_Time"))
-                        scale = PublicFunction.getRoundStatus(DT.Rows(i).Item("MR_MProjCode").ToString)
-                        Scatterchart.AddPoint(DT.Rows(i).Item("XAis").ToString, DateStr, PublicFunction.chFormValue_BG(Convert.ToSingle(DT.Rows(i).Item("MR_Value1")), scale))
+                        roundStatus = PublicFunction.getRoundStatus(DT.Rows(i).Item("MR_MProjCode").ToString)
+                        Scatterchart.AddPoint(DT.Rows(i).Item("XAis").ToString, DateStr, PublicFunction.chFormValue_BG(Convert.ToSingle(DT.Rows(i).Item("MR_Value1")), roundStatus))
                     Next
 
                     AVGDT = data.getBGChartScatterAVGData1(GetData.ChartGroup.MWeek, bDate, eDate, Lang, Convert.ToInt16(slot), rangeF)
@@ -168,13 +166,12 @@ Public Class BGPrintReport
                         '補缺的資料
                         If i > 0 AndAlso Convert.ToInt32(DT.Rows(i).Item("XAis")) - Convert.ToInt32(DT.Rows(i - 1).Item("XAis")) > 1 Then
                             For s As Integer = 1 To Convert.ToInt32(DT.Rows(i).Item("XAis")) - Convert.ToInt32(DT.Rows(i - 1).Item("XAis")) - 1
-                                Dim temp As String = ""
-                                Scatterchart.AddPoint(Convert.ToString(Convert.ToInt32(DT.Rows(i - 1).Item("XAis")) + s), temp, 0.0F)
+                                Scatterchart.AddPoint(Convert.ToString(Convert.ToInt32(DT.Rows(i - 1).Item("XAis")) + s), "", 0.0F)
                             Next
                         End If
                         Dim DateStr As String = PublicFunction.transOSDate(DT.Rows(i).Item("MR_Date")) + " " + PublicFunction.transOSTime(DT.Rows(i).Item("MR_Time"))
-                        scale = PublicFunction.getRoundStatus(DT.Rows(i).Item("MR_MProjCode").ToString)
-                        Scatterchart.AddPoint(DT.Rows(i).Item("XAis").ToString, DateStr, PublicFunction.chFormValue_BG(Convert.ToSingle(DT.Rows(i).Item("MR_Value1")), scale))
+                        roundStatus = PublicFunction.getRoundStatus(DT.Rows(i).Item("MR_MProjCode").ToString)
+                        Scatterchart.AddPoint(DT.Rows(i).Item("XAis").ToString, DateStr, PublicFunction.chFormValue_BG(Convert.ToSingle(DT.Rows(i).Item("MR_Value1")), roundStatus))
                     Next
                     AVGDT = data.getBGChartScatterAVGData1(GetData.ChartGroup.MTime, bDate, eDate, Lang, Convert.ToInt16(slot), rangeF)
                     For i As Integer = 0 To AVGDT.Rows.Count - 1
@@ -195,13 +192,12 @@ Public Class BGPrintReport
                         '補缺的資料
                         If i > 0 AndAlso DateDiff(DateInterval.Day, Convert.ToDateTime(DT.Rows(i - 1).Item("XAis")), Convert.ToDateTime(DT.Rows(i).Item("XAis"))) > 1 Then
                             For s As Integer = 1 To DateDiff(DateInterval.Day, Convert.ToDateTime(DT.Rows(i - 1).Item("XAis")), Convert.ToDateTime(DT.Rows(i).Item("XAis"))) - 1
-                                Dim temp As String = ""
-                                Scatterchart.AddPoint(PublicFunction.transOSDate(DateAdd(DateInterval.Day, s, Convert.ToDateTime(DT.Rows(i - 1).Item("XAis")))), temp, 0.0F)
+                                Scatterchart.AddPoint(PublicFunction.transOSDate(DateAdd(DateInterval.Day, s, Convert.ToDateTime(DT.Rows(i - 1).Item("XAis")))), "", 0.0F)
                             Next
                         End If
                         Dim DateStr As String = PublicFunction.transOSDate(DT.Rows(i).Item("MR_Date")) + " " + PublicFunction.transOSTime(DT.Rows(i).Item("MR_Time"))
-                        scale = PublicFunction.getRoundStatus(DT.Rows(i).Item("MR_MProjCode").ToString)
-                        Scatterchart.AddPoint(PublicFunction.transOSDate(DT.Rows(i).Item("XAis")), DateStr, PublicFunction.chFormValue_BG(Convert.ToSingle(DT.Rows(i).Item("MR_Value1")), scale))
+                        roundStatus = PublicFunction.getRoundStatus(DT.Rows(i).Item("MR_MProjCode").ToString)
+                        Scatterchart.AddPoint(PublicFunction.transOSDate(DT.Rows(i).Item("XAis")), DateStr, PublicFunction.chFormValue_BG(Convert.ToSingle(DT.Rows(i).Item("MR_Value1")), roundStatus))
                     Next
                     AVGDT = data.getBGChartScatterAVGData1(GetData.ChartGroup.MDate, bDate, eDate, Lang, Convert.ToInt16(slot), rangeF)
                     For i As Integer = 0 To AVGDT.Rows.Count - 1
@@ -216,20 +212,18 @@ Public Class BGPrintReport
                 Case Else
                     Scatterchart.XLabel = PublicFunction.getGroupContext(Lang, "chartgroup", 1)
                     DT = data.getBGChartScatterData1(GetData.ChartGroup.MDate, bDate, eDate, Lang, Convert.ToInt16(slot), rangeF)
-                    Dim temp As String = ""
                     For i As Integer = 0 To DT.Rows.Count - 1
                         '補缺的資料
                         If i > 0 AndAlso DateDiff(DateInterval.Day, Convert.ToDateTime(DT.Rows(i - 1).Item("XAis")), Convert.ToDateTime(DT.Rows(i).Item("XAis"))) > 1 Then
                             ' In this default branch too the filler labels come from transOSDate,
                             ' as the data rows do.
                             For s As Integer = 1 To DateDiff(DateInterval.Day, Convert.ToDateTime(DT.Rows(i - 1).Item("XAis")), Convert.ToDateTime(DT.Rows(i).Item("XAis"))) - 1
-                                temp = ""
-                                Scatterchart.AddPoint(PublicFunction.transOSDate(DateAdd(DateInterval.Day, s, Convert.ToDateTime(DT.Rows(i - 1).Item("XAis")))), temp, 0.0F)
+                                Scatterchart.AddPoint(PublicFunction.transOSDate(DateAdd(DateInterval.Day, s, Convert.ToDateTime(DT.Rows(i - 1).Item("XAis")))), "", 0.0F)
                             Next
                         End If
                         Dim DateStr As String = PublicFunction.transOSDate(DT.Rows(i).Item("MR_Date")) + " " + PublicFunction.transOSTime(DT.Rows(i).Item("MR_Time"))
-                        scale = PublicFunction.getRoundStatus(DT.Rows(i).Item("MR_MProjCode").ToString)
-                        Scatterchart.AddPoint(PublicFunction.transOSDate(DT.Rows(i).Item("XAis")), DateStr, PublicFunction.chFormValue_BG(Convert.ToSingle(DT.Rows(i).Item("MR_Value1")), scale))
+                        roundStatus = PublicFunction.getRoundStatus(DT.Rows(i).Item("MR_MProjCode").ToString)
+                        Scatterchart.AddPoint(PublicFunction.transOSDate(DT.Rows(i).Item("XAis")), DateStr, PublicFunction.chFormValue_BG(Convert.ToSingle(DT.Rows(i).Item("MR_Value1")), roundStatus))
                     Next
                     AVGDT = data.getBGChartScatterAVGData1(GetData.ChartGroup.MDate, bDate, eDate, Lang, Convert.ToInt16(slot), rangeF)
                     For i As Integer = 0 To AVGDT.Rows.Count - 1
@@ -294,7 +288,7 @@ Public Class BGPrintReport
         TotalDataSet.Tables(1).Columns.Add("LI_Context", System.Type.GetType("System.String"))
         TotalDataSet.Tables(1).Columns.Add("MR_Note", System.Type.GetType("System.String"))
 
-        Dim CashData As New GetData(UserID)
+        Dim data As New GetData(UserID)
 
         Dim rangeF As Boolean = False
 
@@ -311,28 +305,28 @@ Public Class BGPrintReport
         Dim dt As DataTable
         ' The table query uses the same dates, slot and range flag as getChart, so the listed rows
         ' match the plotted ones.
-        dt = CashData.getBGReportData(bDate, eDate, Convert.ToInt16(Slot), Lang, rangeF)
+        dt = data.getBGReportData(bDate, eDate, Convert.ToInt16(Slot), Lang, rangeF)
         Dim d As New GetData
         Dim unit As String = d.getUSSMeterName(UserID)
 
         Dim dr As DataRow
-        Dim scale As Boolean = True
+        Dim roundStatus As Boolean = True
         ' Every column except the last is copied by position. The last column is read only to
         ' choose the rounding mode, and that column is never written to the report table.
         For i As Integer = 0 To dt.Rows.Count - 1
             dr = TotalDataSet.Tables(1).NewRow
             For j As Integer = 0 To dt.Columns.Count - 1
                 If j = dt.Columns.Count - 1 Then
-                    scale = PublicFunction.getRoundStatus(dt.Rows(i).Item(j).ToString)
+                    roundStatus = PublicFunction.getRoundStatus(dt.Rows(i).Item(j).ToString)
 
                 Else
                     dr(j) = dt.Rows(i).Item(j)
                 End If
             Next
 
-            ' scale holds the value from the last column by this point, because the inner loop has
-            ' already run. Column 3 (MR_Value1) is then replaced with its display text.
-            dr(3) = PublicFunction.setBGDisplay(Convert.ToSingle(dr(3)), scale)
+            ' roundStatus holds the value from the last column by this point, because the inner loop
+            ' has already run. Column 3 (MR_Value1) is then replaced with its display text.
+            dr(3) = PublicFunction.setBGDisplay(Convert.ToSingle(dr(3)), roundStatus)
             dr(0) = PublicFunction.transOSDate(dr(0))
             dr(1) = PublicFunction.transOSTime(dr(1))
 
@@ -377,11 +371,10 @@ Public Class BGPrintReport
         ' Each statistics call fills N, AVG, Max, Min and SD through its trailing arguments. The
         ' two numbers before them select the band: (0, 0) for all readings, here, then (upper, 0),
         ' (upper, lower) and (0, lower) for the Above, Within and Below rows.
-        CashData.getBGReportSTData(bDate, eDate, Convert.ToInt16(Slot), Lang, rangeF, 0, 0, N1, AVG1, Max1, Min1, SD1)
+        data.getBGReportSTData(bDate, eDate, Convert.ToInt16(Slot), Lang, rangeF, 0, 0, N1, AVG1, Max1, Min1, SD1)
         Dim _N1 As Int32 = Convert.ToInt32(N1)
-        ' N1 is converted to an integer both here and for _N1 above. A non-numeric count throws
-        ' before the report is shown.
-        BgChartReport.SetParameterValue("N1", Convert.ToInt32(N1))
+        ' A non-numeric count throws before the report is shown.
+        BgChartReport.SetParameterValue("N1", _N1)
         BgChartReport.SetParameterValue("AVG1", AVG1)
         BgChartReport.SetParameterValue("Max1", Max1)
         BgChartReport.SetParameterValue("Min1", Min1)
@@ -400,9 +393,9 @@ Public Class BGPrintReport
         If My.Settings.SBGUnit = 1 Then
             Dim _utarget As Int32 = PublicFunction.getUserTarget(UserID, PublicFunction.TargetType.UpperTarget)
             Dim _ftarget As Int32 = PublicFunction.getUserTarget(UserID, PublicFunction.TargetType.LowerTarget)
-            CashData.getBGReportSTData(bDate, eDate, Convert.ToInt16(Slot), Lang, rangeF, _utarget, 0, N2, AVG2, Max2, Min2, SD2)
+            data.getBGReportSTData(bDate, eDate, Convert.ToInt16(Slot), Lang, rangeF, _utarget, 0, N2, AVG2, Max2, Min2, SD2)
             _N2 = Convert.ToInt32(N2)
-            BgChartReport.SetParameterValue("N2", Convert.ToInt32(N2))
+            BgChartReport.SetParameterValue("N2", _N2)
             BgChartReport.SetParameterValue("AVG2", AVG2)
             BgChartReport.SetParameterValue("Max2", Max2)
             BgChartReport.SetParameterValue("Min2", Min2)
@@ -413,9 +406,9 @@ Public Class BGPrintReport
             Dim Max3 As String
             Dim Min3 As String
             Dim SD3 As String
-            CashData.getBGReportSTData(bDate, eDate, Convert.ToInt16(Slot), Lang, rangeF, _utarget, _ftarget, N3, AVG3, Max3, Min3, SD3)
+            data.getBGReportSTData(bDate, eDate, Convert.ToInt16(Slot), Lang, rangeF, _utarget, _ftarget, N3, AVG3, Max3, Min3, SD3)
             _N3 = Convert.ToInt32(N3)
-            BgChartReport.SetParameterValue("N3", Convert.ToInt32(N3))
+            BgChartReport.SetParameterValue("N3", _N3)
             BgChartReport.SetParameterValue("AVG3", AVG3)
             BgChartReport.SetParameterValue("Max3", Max3)
             BgChartReport.SetParameterValue("Min3", Min3)
@@ -426,9 +419,9 @@ Public Class BGPrintReport
             Dim Max4 As String
             Dim Min4 As String
             Dim SD4 As String
-            CashData.getBGReportSTData(bDate, eDate, Convert.ToInt16(Slot), Lang, rangeF, 0, _ftarget, N4, AVG4, Max4, Min4, SD4)
+            data.getBGReportSTData(bDate, eDate, Convert.ToInt16(Slot), Lang, rangeF, 0, _ftarget, N4, AVG4, Max4, Min4, SD4)
             _N4 = Convert.ToInt32(N4)
-            BgChartReport.SetParameterValue("N4", Convert.ToInt32(N4))
+            BgChartReport.SetParameterValue("N4", _N4)
             BgChartReport.SetParameterValue("AVG4", AVG4)
             BgChartReport.SetParameterValue("Max4", Max4)
             BgChartReport.SetParameterValue("Min4", Min4)
@@ -439,9 +432,9 @@ Public Class BGPrintReport
 
             _utarget = PublicFunction.getUserTarget_1(UserID, PublicFunction.TargetType.UpperTarget_1)
             _ftarget = PublicFunction.getUserTarget_1(UserID, PublicFunction.TargetType.LowerTarget_1)
-            CashData.getBGReportSTData(bDate, eDate, Convert.ToInt16(Slot), Lang, rangeF, _utarget, 0, N2, AVG2, Max2, Min2, SD2)
+            data.getBGReportSTData(bDate, eDate, Convert.ToInt16(Slot), Lang, rangeF, _utarget, 0, N2, AVG2, Max2, Min2, SD2)
             _N2 = Convert.ToInt32(N2)
-            BgChartReport.SetParameterValue("N2", Convert.ToInt32(N2))
+            BgChartReport.SetParameterValue("N2", _N2)
             BgChartReport.SetParameterValue("AVG2", AVG2)
             BgChartReport.SetParameterValue("Max2", Max2)
             BgChartReport.SetParameterValue("Min2", Min2)
@@ -452,9 +445,9 @@ Public Class BGPrintReport
             Dim Max3 As String
             Dim Min3 As String
             Dim SD3 As String
-            CashData.getBGReportSTData(bDate, eDate, Convert.ToInt16(Slot), Lang, rangeF, _utarget, _ftarget, N3, AVG3, Max3, Min3, SD3)
+            data.getBGReportSTData(bDate, eDate, Convert.ToInt16(Slot), Lang, rangeF, _utarget, _ftarget, N3, AVG3, Max3, Min3, SD3)
             _N3 = Convert.ToInt32(N3)
-            BgChartReport.SetParameterValue("N3", Convert.ToInt32(N3))
+            BgChartReport.SetParameterValue("N3", _N3)
             BgChartReport.SetParameterValue("AVG3", AVG3)
             BgChartReport.SetParameterValue("Max3", Max3)
             BgChartReport.SetParameterValue("Min3", Min3)
@@ -465,9 +458,9 @@ Public Class BGPrintReport
             Dim Max4 As String
             Dim Min4 As String
             Dim SD4 As String
-            CashData.getBGReportSTData(bDate, eDate, Convert.ToInt16(Slot), Lang, rangeF, 0, _ftarget, N4, AVG4, Max4, Min4, SD4)
+            data.getBGReportSTData(bDate, eDate, Convert.ToInt16(Slot), Lang, rangeF, 0, _ftarget, N4, AVG4, Max4, Min4, SD4)
             _N4 = Convert.ToInt32(N4)
-            BgChartReport.SetParameterValue("N4", Convert.ToInt32(N4))
+            BgChartReport.SetParameterValue("N4", _N4)
             BgChartReport.SetParameterValue("AVG4", AVG4)
             BgChartReport.SetParameterValue("Max4", Max4)
             BgChartReport.SetParameterValue("Min4", Min4)
