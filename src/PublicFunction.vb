@@ -46,7 +46,7 @@ Friend NotInheritable Class PublicFunction
     ''' <summary>
     ''' Upper bound on the number of users, checked by canAddNew.
     ''' </summary>
-    Public Shared UserControl As Short = 5
+    Public Shared MaxUserCount As Short = 5
 #End Region
 
     ''' <summary>
@@ -398,7 +398,6 @@ Friend NotInheritable Class PublicFunction
         ' Searches only the panel's direct children. A control with this name that is not a
         ' DateTimePicker makes DirectCast throw; no match returns Nothing.
         Dim i As Integer = 0
-        i = 0
         Do While i < srcForm.Controls.Count
             If srcForm.Controls(i).Name = strName Then
                 Return DirectCast(srcForm.Controls(i), DateTimePicker)
@@ -476,7 +475,7 @@ Friend NotInheritable Class PublicFunction
         If My.Settings.SBGUnit = 1 Then
             Return IValue
         ElseIf My.Settings.SBGUnit = 2 Then
-            Return Round4To5(CSng((IValue / 18)))
+            Return Round4To5(IValue / 18)
         End If
         Return 1
     End Function
@@ -489,9 +488,9 @@ Friend NotInheritable Class PublicFunction
         End If
 
         If My.Settings.SThermoUnit = 1 Then  '体温为摄氏
-            Return CSng((IValue / 10))
+            Return IValue / 10
         ElseIf My.Settings.SThermoUnit = 2 Then '体温为华氏
-            Return Round4To5(CSng((((CSng(IValue / 10)) * 9) / 5) + 32))
+            Return Round4To5(CSng(IValue / 10) * 9 / 5 + 32)
         End If
         Return 1
     End Function
@@ -511,7 +510,7 @@ Friend NotInheritable Class PublicFunction
         If My.Settings.SThermoUnit = 1 Then '体温为摄氏
             Return IValue
         ElseIf My.Settings.SThermoUnit = 2 Then '体温为华氏
-            Return Round4To5(CSng((((IValue) * 9) / 5) + 32))
+            Return Round4To5(((IValue * 9) / 5) + 32)
         End If
 
         Return 1
@@ -530,9 +529,9 @@ Friend NotInheritable Class PublicFunction
             Return IValue
         ElseIf My.Settings.SBGUnit = 2 Then
             If roundstatus Then
-                Return Round4To5(CSng((IValue / 18)))
+                Return Round4To5(IValue / 18)
             Else
-                Return myRoundFloor(CSng((IValue / 18)))
+                Return myRoundFloor(IValue / 18)
             End If
         End If
         Return 1
@@ -548,9 +547,9 @@ Friend NotInheritable Class PublicFunction
         ' Keyed on the glucose unit setting, not a separate ketone setting. Both branches truncate
         ' to one decimal: 45 gives 1.5 with setting 2 and 15.6 with setting 1.
         If My.Settings.SBGUnit = 1 Then
-            Return myRoundFloor(CSng((IValue / 30) * 10.4F))
+            Return myRoundFloor((IValue / 30) * 10.4F)
         ElseIf My.Settings.SBGUnit = 2 Then
-            Return myRoundFloor(CSng(IValue / 30))
+            Return myRoundFloor(IValue / 30)
         End If
         Return 1
     End Function
@@ -562,7 +561,7 @@ Friend NotInheritable Class PublicFunction
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Shared Function BGValue1(ByVal IValue As Single) As Single
-        Return PublicFunction.Round4To5(CSng(IValue / 18))
+        Return PublicFunction.Round4To5(IValue / 18)
     End Function
 
     ''' <summary>
@@ -587,7 +586,7 @@ Friend NotInheritable Class PublicFunction
         If My.Settings.SBGUnit = 1 Then
             Return IValue
         ElseIf My.Settings.SBGUnit = 2 Then
-            Return CSng((IValue * 18))
+            Return IValue * 18
         End If
         Return 1
     End Function
@@ -820,8 +819,7 @@ Friend NotInheritable Class PublicFunction
         Else
             y = tenths / 10
         End If
-        Dim z1 As Single = CSng(y)
-        Return z1
+        Return CSng(y)
     End Function
 
     ''' <summary>
@@ -848,9 +846,9 @@ Friend NotInheritable Class PublicFunction
         Dim oGetData As New GetData
         Dim userNum As Int16
         userNum = oGetData.getUserNum()
-        ' The comparison is strictly less than UserControl, so with a limit of 5 a sixth user is
+        ' The comparison is strictly less than MaxUserCount, so with a limit of 5 a sixth user is
         ' refused.
-        If userNum < PublicFunction.UserControl Then
+        If userNum < PublicFunction.MaxUserCount Then
             'need add new user
             Return True
         End If
@@ -1003,9 +1001,9 @@ Friend NotInheritable Class PublicFunction
             Return IValue
         ElseIf My.Settings.SBGUnit = 2 Then
             If roundstatus Then
-                Return Round4To5(CSng((IValue / 18)))
+                Return Round4To5(IValue / 18)
             Else
-                Return myRoundFloor(CSng((IValue / 18)))
+                Return myRoundFloor(IValue / 18)
             End If
         End If
         Return 1
@@ -1050,7 +1048,6 @@ Friend NotInheritable Class PublicFunction
         myResult.MIN = 0
         myResult.STD = 0
 
-        Dim fAverage As Single = 0
         ' Results are copied into myResult only after every step succeeds, so any exception,
         ' including one from a Nothing list, returns all zeros.
         Try
@@ -1058,9 +1055,7 @@ Friend NotInheritable Class PublicFunction
                 list.Sort()
 
                 For Each value As Single In list
-                    Dim fValue As Single = CSng(value)
-                    allValue += fValue
-                    fAverage += fValue
+                    allValue += value
                     ' The running sum is rounded to one decimal after every addition, so the
                     ' average comes from rounded sums. For 1.26 and 1.26 the sum becomes 2.6 and
                     ' the average 1.3.
@@ -1073,8 +1068,7 @@ Friend NotInheritable Class PublicFunction
                 ' For 2 and 4 it is sqrt(2 / 1), about 1.414.
                 If list.Count > 1 Then
                     For Each value As Single In list
-                        Dim fValue As Single = CSng(value)
-                        Dim difference As Single = fValue - average
+                        Dim difference As Single = value - average
                         totalvalue += Math.Pow(difference, 2)
                     Next
                     totalvalue = Math.Sqrt(totalvalue / (list.Count - 1))
