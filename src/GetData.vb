@@ -322,7 +322,7 @@ Public Class GetData
     ''' and are returned as one row with VCOU, VAVG, VMAX, VMIN and VSD.
     ''' </summary>
     Public Function getThermoReportSTData(ByVal strDate As Date, ByVal endDate As Date, ByVal strTime As Date, ByVal endTime As Date, ByVal ifAllDate As Boolean, ByVal ifAllTime As Boolean, ByVal T1 As Single, ByVal T2 As Single) As DataTable
-        Dim BPSTData As New DataTable
+        Dim ThermoSTData As New DataTable
         Try
             Dim dbAcc As New DBAccess_OleDB(DataDb)
             Dim sSelect As String = ""
@@ -357,9 +357,9 @@ Public Class GetData
                 sSelect = sSelect & " and MR_Value1 <= " & T1.ToString(Globalization.CultureInfo.InvariantCulture) & " and MR_Value1 >= " & T2.ToString(Globalization.CultureInfo.InvariantCulture)
             End If
 
-            BPSTData = dbAcc.GetDataTable(sSelect)
+            ThermoSTData = dbAcc.GetDataTable(sSelect)
 
-            Return BPSTData
+            Return ThermoSTData
 
         Catch ex As Exception
             MessageBox.Show(ex.Message)
@@ -542,7 +542,7 @@ Public Class GetData
     End Function
     Public Function getTimeRangeItem(ByVal lang As String, ByVal CBType As Integer) As DataTable
 
-        Dim SlotItem As New DataTable
+        Dim TimeRangeItem As New DataTable
 
         Try
 
@@ -556,9 +556,9 @@ Public Class GetData
                 sSelect = sSelect & " and LI_Cde <> 0"
             End If
             sSelect = sSelect & " order by LI_Cde"
-            SlotItem = dbAcc.GetDataTable(sSelect)
+            TimeRangeItem = dbAcc.GetDataTable(sSelect)
 
-            Return SlotItem
+            Return TimeRangeItem
 
         Catch ex As Exception
 
@@ -1354,14 +1354,14 @@ Public Class GetData
 
         Try
             Dim dbAcc As New DBAccess_OleDB(DataDb)
-            Dim Para As String = ""
+            Dim sQuery As String = ""
 
 
             Dim avgDataList As New List(Of List(Of Single)) 'Array of the group by hour data
             Dim XAisList As New List(Of String) 'Array of the XAis
             Dim CurXAis As String = ""
 
-            Dim AdditionalColumn As String = ""
+            Dim sOrderBy As String = ""
             Dim sSelect As String = ""
 
             AVGDataTable = New DataTable
@@ -1383,17 +1383,16 @@ Public Class GetData
                     sSelect = "Select MR_Date as XAis, MR_Value1, MR_MProjCode " & _
                         " From MResult Where MR_Type = 1 and " & sShowBGType & _
                         " And MR_UserID = '" & SqlText(UserID) & "'"
-                    ' AdditionalColumn is still empty at this point, so Para holds just the
-                    ' select. The ORDER BY clause is parked in AdditionalColumn and appended only
-                    ' after the date, slot and 20 to 600 filters have joined the WHERE clause.
-                    Para = AdditionalColumn & sSelect
-                    AdditionalColumn = " Order By MR_Date "
+                    ' The ORDER BY clause is parked in sOrderBy and appended only after the date,
+                    ' slot and 20 to 600 filters have joined the WHERE clause.
+                    sQuery = sSelect
+                    sOrderBy = " Order By MR_Date "
                 Case ChartGroup.MTime
                     sSelect = "Select Hour(MR_Time) as XAis, MR_Value1, MR_MProjCode " & _
                         " From MResult Where MR_Type = 1 and " & sShowBGType & _
                         " And MR_UserID = '" & SqlText(UserID) & "'"
-                    Para = AdditionalColumn & sSelect
-                    AdditionalColumn = " Order By Hour(MR_Time)"
+                    sQuery = sSelect
+                    sOrderBy = " Order By Hour(MR_Time)"
                 Case ChartGroup.MWeek
                     sSelect = "Select LI_Context as XAis,MR_Value1, MR_MProjCode  " & _
                         " From MResult,LanguageItem" & _
@@ -1402,8 +1401,8 @@ Public Class GetData
                          "  And LI_Type = 'WeekDayName' " & _
                        " And LI_Language = '" & SqlText(Lang) & "' " & _
                        "  And WeekDay(MR_Date) = LI_Cde "
-                    Para = AdditionalColumn & sSelect
-                    AdditionalColumn = " Order By WeekDay(MR_Date)"
+                    sQuery = sSelect
+                    sOrderBy = " Order By WeekDay(MR_Date)"
                 Case ChartGroup.MSlot
                     sSelect = "Select LI_Context as XAis,MR_Value1, MR_MProjCode " & _
                          " From MResult,LanguageItem" & _
@@ -1412,36 +1411,32 @@ Public Class GetData
                           "  And LI_Type =  'slot'  " & _
                         " And LI_Language = '" & SqlText(Lang) & "' " & _
                         "  And MR_Slot = LI_Cde "
-                    Para = AdditionalColumn & sSelect
-                    AdditionalColumn = " Order By MR_Slot"
+                    sQuery = sSelect
+                    sOrderBy = " Order By MR_Slot"
             End Select
 
             If Not ifAll Then
 
-                Para = Para & " and MR_Date >= #" & GT(strDate.Date) & _
+                sQuery = sQuery & " and MR_Date >= #" & GT(strDate.Date) & _
                                 "#  and MR_Date <= #" & GT(endDate.Date) & "# "
             End If
 
             If slot <> 0 Then
 
-                Para = Para & " and MR_Slot =" & slot.ToString()
+                sQuery = sQuery & " and MR_Slot =" & slot.ToString()
 
 
             End If
 
-            Para = Para + " and MR_Value1 >= 20 and MR_Value1 <= 600"
+            sQuery = sQuery + " and MR_Value1 >= 20 and MR_Value1 <= 600"
             ' The ORDER BY must stay last. It is what puts rows with equal XAis next to each
             ' other, and the grouping loop below depends on that.
-            ChartTable = dbAcc.GetDataTable(Para & AdditionalColumn)
+            ChartTable = dbAcc.GetDataTable(sQuery & sOrderBy)
 
             Dim bFirstTime As Boolean = True
-            Dim ChartRowsCount As Integer = ChartTable.Rows.Count
-            Dim avgData As New List(Of Single) ' avg value of the same type of the xais
-            Dim iNo As Integer = 0
             Dim iSel As Integer = 0
             'Starting process the avg
             For Each dr As DataRow In ChartTable.Rows
-                iNo = iNo + 1
                 ' Grouping works on runs of equal XAis text, not on distinct values. Each run
                 ' opens a new list at index iSel in avgDataList, parallel to XAisList. Unsorted
                 ' input A, A, B, A would give three groups, two of them labelled A. For MWeek and
@@ -2263,11 +2258,11 @@ Public Class GetData
             sSelect = sSelect & " Order by MR_Date Desc,MR_Time Desc"
             BPData = dbAcc.GetDataTable(sSelect)
 
-            Dim ModifyBGData As New DataTable
-            ModifyBGData.Columns.Add("MR_Value", GetType(Single))
+            Dim ModifyBPData As New DataTable
+            ModifyBPData.Columns.Add("MR_Value", GetType(Single))
             Dim BPValue As Single = 0
             For i As Integer = 0 To BPData.Rows.Count - 1
-                Dim dr As DataRow = ModifyBGData.NewRow
+                Dim dr As DataRow = ModifyBPData.NewRow
                 If QType = 1 Then
                     BPValue = chFormValue_BP(BPData.Rows(i)("MR_Value1"), getRoundStatus(BPData.Rows(i)("MR_MProjCode").ToString))
                 ElseIf QType = 2 Then
@@ -2285,41 +2280,41 @@ Public Class GetData
                     If T1 <> 0 AndAlso T2 = 0 Then
                         If (MRStatic > New Decimal(T1)) Then
                             dr("MR_Value") = BPValue
-                            ModifyBGData.Rows.Add(dr)
+                            ModifyBPData.Rows.Add(dr)
                         End If
                     ElseIf T1 = 0 AndAlso T2 <> 0 Then
                         If (MRStatic < New Decimal(T2)) Then
                             dr("MR_Value") = BPValue
-                            ModifyBGData.Rows.Add(dr)
+                            ModifyBPData.Rows.Add(dr)
                         End If
                     ElseIf T1 <> 0 AndAlso T2 <> 0 Then
                         If (MRStatic <= New Decimal(T1)) AndAlso (MRStatic >= New Decimal(T2)) Then
                             dr("MR_Value") = BPValue
-                            ModifyBGData.Rows.Add(dr)
+                            ModifyBPData.Rows.Add(dr)
                         End If
                     Else
                         dr("MR_Value") = BPValue
-                        ModifyBGData.Rows.Add(dr)
+                        ModifyBPData.Rows.Add(dr)
                     End If
                 Else
                     dr("MR_Value") = BPValue
-                    ModifyBGData.Rows.Add(dr)
+                    ModifyBPData.Rows.Add(dr)
                 End If
             Next
-            sCount = ModifyBGData.Rows.Count.ToString()
-            AVG = String.Format("{0:N2}", ModifyBGData.Compute("AVG(MR_Value)", String.Empty))
+            sCount = ModifyBPData.Rows.Count.ToString()
+            AVG = String.Format("{0:N2}", ModifyBPData.Compute("AVG(MR_Value)", String.Empty))
             If AVG = String.Empty Then
                 AVG = "0.00"
             End If
-            Max = String.Format("{0:N2}", ModifyBGData.Compute("Max(MR_Value)", String.Empty))
+            Max = String.Format("{0:N2}", ModifyBPData.Compute("Max(MR_Value)", String.Empty))
             If Max = String.Empty Then
                 Max = "0.00"
             End If
-            Min = String.Format("{0:N2}", ModifyBGData.Compute("Min(MR_Value)", String.Empty))
+            Min = String.Format("{0:N2}", ModifyBPData.Compute("Min(MR_Value)", String.Empty))
             If Min = String.Empty Then
                 Min = "0.00"
             End If
-            Stdev = String.Format("{0:N2}", ModifyBGData.Compute("Stdev(MR_Value)", String.Empty))
+            Stdev = String.Format("{0:N2}", ModifyBPData.Compute("Stdev(MR_Value)", String.Empty))
             If Stdev = String.Empty Then
                 Stdev = "0.00"
             End If
@@ -3113,14 +3108,14 @@ Public Class GetData
         End If
     End Function
 
-    Public Function getMProjCode(ByVal meterID As String) As String
+    Public Function getMProjCode(ByVal resultAutoID As String) As String
         Dim ProjCode As String = ""
 
         Dim DBAcc As New DBAccess_OleDB(DataDb)
         Dim autoID As Integer
         ' The argument must parse as an integer and is used as an MResult MR_AutoID. Text that
         ' does not parse gives "" without touching the database, and a missing row also gives "".
-        If Not Integer.TryParse(meterID, autoID) Then
+        If Not Integer.TryParse(resultAutoID, autoID) Then
             Return ProjCode
         End If
         ProjCode = DBAcc.ExecuteScalar("select MR_MProjCode from MResult where MR_AutoID=" & autoID)
